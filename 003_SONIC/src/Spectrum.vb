@@ -1,0 +1,93 @@
+''' <summary>
+''' Live spectrum and real-time readings window, refreshed from SpectrumTimer.
+''' </summary>
+Public Class Spectrum
+
+    Dim xZoom As Integer = 1
+    Dim yGain, yHold As Single
+    Dim g As Graphics
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        g = PB1.CreateGraphics
+
+        Me.Location = New Point(MF.Location.X + 20, MF.Location.Y + 73)
+
+        cbGo.Text = "Running"
+        cbGo.BackColor = Color.LightPink
+        ' The first tick comes after 100 ms so data shows almost at once; Tick then sets 5000 ms
+        ' for later refreshes.
+        SpectrumTimer.Interval = 100
+        SpectrumTimer.Enabled = True
+        cbGain.Text = "<"
+        cbZoom.Text = ">"
+        MultiTrace.Visible = MF.FactoryMode
+        LockVGain.Visible = MF.FactoryMode
+        MessLbl.Visible = MF.FactoryMode
+        Squelch.Visible = MF.FactoryMode
+        SquelchUpDn.Visible = MF.FactoryMode
+
+    End Sub
+
+    Private Sub cbGo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbGo.Click
+
+        ' The run state is kept only in the button text, so these strings must match exactly.
+        If cbGo.Text = "Running" Then
+            cbGo.Text = "Paused"
+            cbGo.BackColor = Color.LightGreen
+            SpectrumTimer.Enabled = False
+        Else
+            cbGo.Text = "Running"
+            cbGo.BackColor = Color.LightPink
+            SpectrumTimer.Enabled = True
+        End If
+    End Sub
+
+    Private Sub cbZoom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbZoom.Click
+        ' Zoom steps 1, 2, 3 and wraps back to 1; cbGain steps down and stops at 1.
+        xZoom += 1
+        If xZoom = 4 Then xZoom = 1
+    End Sub
+
+    Private Sub cbGain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbGain.Click
+        If xZoom > 1 Then xZoom -= 1
+    End Sub
+
+    Private Sub RetButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RetButton.Click
+        ' The timer is stopped first so no further tick fires while the form closes.
+        SpectrumTimer.Enabled = False
+        Me.Close()
+    End Sub
+
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpectrumTimer.Tick
+        SpectrumTimer.Interval = 5000
+        update_DISPLAY()
+    End Sub
+
+    Private Sub update_DISPLAY()
+        Dim chan_cnt As Integer
+        Dim ACT As String = "RTC"
+
+        'draw color spectrum 
+        Display_FFT_BINS()
+
+        '  -----------------------parse frame data--------------------------------
+        chan_cnt = 32
+        Call get_CHANS(chan_cnt, ACT)
+
+        '---------------------display rt data---------------------------------
+        RTDBox.Text = ""
+
+        For i = 0 To 5
+            ' Six signed 16-bit values at byte offsets 4 to 14, then a 32-bit value at 16 and
+            ' 16-bit values at 32 and 34, giving nine fields for the nine Label1 headings. Each is
+            ' padded to five digits plus a space, e.g. 12 gives "00012 ".
+            RTDBox.Text &= byteto16S(RBUF, i * 2 + 4).ToString("0#### ")
+        Next
+
+        RTDBox.Text &= byteto32(RBUF, 16).ToString("0#### ")
+        RTDBox.Text &= byteto16S(RBUF, 32).ToString("0#### ")
+        RTDBox.Text &= byteto16S(RBUF, 34).ToString("0#### ")
+
+    End Sub
+
+End Class
