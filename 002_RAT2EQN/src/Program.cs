@@ -208,7 +208,7 @@ namespace RAT2EQN
 
         private static void runV4(string schemeName)
         {
-            string path = new Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath;  //need the file Path not the URL.
+            string path = Path.GetDirectoryName(new Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath);  //need the file Path not the URL.
 
 
             // The ED file is always read from the executable's folder as <schemeName>.ED, and the
@@ -311,7 +311,7 @@ namespace RAT2EQN
             }
             else
             {
-                string path = new Uri(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().CodeBase)).LocalPath;  //need the file Path not the URL.
+                string path = Path.GetDirectoryName(new Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath);  //need the file Path not the URL.
                 // A relative source is taken from the executable's folder, not the working
                 // directory.
                 string file = Path.Combine(path, source);

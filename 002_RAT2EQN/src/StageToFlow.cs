@@ -739,7 +739,7 @@ namespace RAT2EQN
 			w.WriteLine("; SITEID=" + Rating.SiteId);
 			if (!string.IsNullOrEmpty(Rating.Notes))
 			{
-				var notes = Rating.Notes.Trim().Split('\r');
+				var notes = Rating.Notes.Trim().Replace(Environment.NewLine, "\r").Split('\r');
 				bool titleLine = true;
 				foreach (var line in notes)
 				{
@@ -998,7 +998,7 @@ namespace RAT2EQN
 			w.WriteLine("; SITEID=" + Rating.SiteId);
 			if (!string.IsNullOrEmpty(Rating.Notes))
 			{
-				var notes = Rating.Notes.Trim().Split('\r');
+				var notes = Rating.Notes.Trim().Replace(Environment.NewLine, "\r").Split('\r');
 				bool titleLine = true;
 				foreach (var line in notes)
 				{

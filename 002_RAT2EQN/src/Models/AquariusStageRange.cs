@@ -46,10 +46,11 @@ namespace RAT2EQN.Models
             }
 
             // Only the form "Q = a*(y-b)^c" yields the tokens Q, a, y, b, c read below. A '+'
-            // inside the brackets gives too few tokens and throws.
+            // inside the brackets gives too few tokens and throws. The '-' is a split character, so
+            // b comes back without its sign and the additive Offset is -b.
             var nums = equationString.Split(new char[] { '=', ' ', '*', '(', '-', ')', '^' }, System.StringSplitOptions.RemoveEmptyEntries);
             sr.Equation.Multiplier = double.Parse(nums[1].Trim());
-            sr.Equation.Offset = double.Parse(nums[3].Trim());
+            sr.Equation.Offset = -double.Parse(nums[3].Trim());
             sr.Equation.Power = double.Parse(nums[4].Trim());
 
             return sr;
