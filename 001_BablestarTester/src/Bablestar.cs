@@ -188,8 +188,8 @@ namespace BablestarTester
             if (response.Length < 3) throw new InvalidResponseException();
 
             if (response[0] != RTUAddress) throw new RTUAddressMismatchException();
-            if (response[1] != 0x04) throw new FunctionMismatchException();
             if (response[1] == 0x84) throw new ModbusErrorException();
+            if (response[1] != 0x04) throw new FunctionMismatchException();
             // Expected byte count is two bytes per register. Example: 3 channels give 4 * 3 + 2 =
             // 14.
             if (response[2] != 4 * channels + 2) throw new InvalidResponseException();
@@ -212,7 +212,7 @@ namespace BablestarTester
                 // becomes -2.
                 if (val > 32767)
                 {
-                    val = val - 65535 + 1;
+                    val = val - 65535 - 1;
                 }
                 // The step is i rather than i / 2, so the target register advances by two per
                 // channel.
@@ -263,8 +263,8 @@ namespace BablestarTester
             if (response.Length < 3) throw new InvalidResponseException();
 
             if (response[0] != RTUAddress) throw new RTUAddressMismatchException();
-            if (response[1] != 0x04) throw new FunctionMismatchException();
             if (response[1] == 0x84) throw new ModbusErrorException();
+            if (response[1] != 0x04) throw new FunctionMismatchException();
             // The reply must hold the 4-byte address float plus 4 bytes per channel, starting at
             // offset 3.
             if (response.Length < 3 + response[2] || 3 + response[2] < 7 + channels * 4) throw new InvalidResponseException();

@@ -38,6 +38,31 @@ namespace BablestarTester
     }
 
     /// <summary>
+    /// The type of Bablestar.NewComms: raised with every frame sent or received.
+    /// </summary>
+    public delegate void ModbusEventHandler(object sender, ModbusEventArgs args);
+
+    /// <summary>
+    /// The Modbus RTU CRC-16 (polynomial 0xA001 reflected, seed 0xFFFF), sent low byte first.
+    /// </summary>
+    public static class ModCRC16
+    {
+        public static ushort CalcCRC16(byte[] data, int offset, int length)
+        {
+            ushort crc = 0xFFFF;
+            for (int i = offset; i < offset + length; i++)
+            {
+                crc ^= data[i];
+                for (int bit = 0; bit < 8; bit++)
+                {
+                    crc = (crc & 1) != 0 ? (ushort)((crc >> 1) ^ 0xA001) : (ushort)(crc >> 1);
+                }
+            }
+            return crc;
+        }
+    }
+
+    /// <summary>
     /// Thrown when nothing arrives within the 0.5 s receive window.
     /// </summary>
     public class NoResponseException : System.Exception
