@@ -148,7 +148,7 @@ namespace StarGit
       // the Uri conversion to a local path.
       if (string.IsNullOrEmpty(_output))
       {
-        _output = new Uri(Path.GetDirectoryName(Assembly.GetExecutingAssembly().CodeBase)).LocalPath;
+        _output = Path.GetDirectoryName(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath);
         consoleMessage("Using application path: " + _output);
       }
 
