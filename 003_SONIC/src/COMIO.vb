@@ -15,6 +15,15 @@ Module COMIO
     Public GAIN(), OFFSET() As Double
     Public ADOFF(), SIZE(), TYPE() As Integer
     Dim Com As New System.IO.Ports.SerialPort
+    ''' <summary>
+    ''' The Config.io_TRACE states of one exchange: line opened, frame sent, reply read, reply failed.
+    ''' </summary>
+    Public Enum IOTRACE
+        WR1 = 1
+        WR2 = 2
+        RDX = 3
+        RDF = 4
+    End Enum
     Public com_PARITY As Integer = 0, com_STOPBITS As Integer = 1
     ''' <summary>
     ''' The CRC is appended high byte first, so running this over a received frame including its CRC

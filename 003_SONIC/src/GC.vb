@@ -147,6 +147,11 @@ Public Class GC
         CBUF = HBUF : TCUR = TOHL
     End Sub
 
+    Private Sub ExitB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitB.Click
+        ' Closing the window ends the drawing loop of GRAPH.file_DISPLAY.
+        Me.Close()
+    End Sub
+
     Private Sub CBRed_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CBRed.SelectedIndexChanged
         Red = CBRed.SelectedIndex
     End Sub

@@ -309,6 +309,42 @@ Module SUBR
     ''' <summary>
     ''' chn selects byte 2: "LGR" gives 5, "BK0" gives 7, and anything else gives 2.
     ''' </summary>
+    ''' <summary>
+    ''' Takes a DSO window: DSOSAMPL with the setup bytes (channel 1, channel 2 or 255, rate index,
+    ''' samples code, analog gain, digital gain, HP filter index, sample words, PWD range, gate,
+    ''' burst and piezos) starts it, then DSOGET fetches n I/Q samples, 512 bytes a frame, each I
+    ''' and Q one (ssiz = 1) or two (ssiz = 2) 16-bit words. Returns False when an exchange fails.
+    ''' </summary>
+    Public Function get_DSO(ByVal setup() As Byte, ByVal n As Integer, ByVal ssiz As Integer, ByRef I() As Double, ByRef Q() As Double) As Boolean
+        Dim k, s, blk As Integer
+        ReDim WBUF(setup.Length + 1)
+        WBUF(0) = MF.com_ADDR
+        WBUF(1) = com_DSOSAMPL
+        setup.CopyTo(WBUF, 2)
+        If sendreceive_FRAME(4, 3, 1000, "Cancel") <> 0 Then Return False
+        ReDim I(n - 1)
+        ReDim Q(n - 1)
+        blk = 512 \ (4 * ssiz)
+        For s = 0 To n - 1 Step blk
+            ReDim WBUF(5)
+            WBUF(0) = MF.com_ADDR
+            WBUF(1) = com_DSOGET
+            U16tobyte(WBUF, 2, s)
+            U16tobyte(WBUF, 4, blk)
+            If sendreceive_FRAME(4 + blk * 4 * ssiz, 3, 300, "Cancel") <> 0 Then Return False
+            For k = 0 To blk - 1
+                If ssiz = 1 Then
+                    I(s + k) = byteto16S(RBUF, 2 + k * 4)
+                    Q(s + k) = byteto16S(RBUF, 4 + k * 4)
+                Else
+                    I(s + k) = byteto32S(RBUF, 2 + k * 8)
+                    Q(s + k) = byteto32S(RBUF, 6 + k * 8)
+                End If
+            Next
+        Next
+        Return True
+    End Function
+
     Public Function get_CHANS(Optional ByRef siz As Integer = 10, Optional ByRef chn As String = "LGR") As Integer
         ReDim WBUF(3)
         WBUF(0) = MF.com_ADDR

@@ -90,4 +90,52 @@ Public Class Spectrum
 
     End Sub
 
+    ''' <summary>
+    ''' Draws the Doppler spectrum of a 512-sample I/Q window from the QSD's Doppler channels
+    ''' (DOP00A as I, DOP90B as Q), forward flow right of centre and reverse left. xZoom widens the
+    ''' centre; the vertical gain follows the peak into yHold unless LockVGain holds it;
+    ''' MultiTrace keeps earlier traces; bins under the Squelch percentage of the peak are left out.
+    ''' </summary>
+    Private Sub Display_FFT_BINS()
+        Const N As Integer = 512
+        Dim I(), Q() As Double
+        Dim mag(N - 1) As Double
+        Dim peak As Double = 0, pk As Integer = 0
+        If Not get_DSO(New Byte() {4, 5, 3, 0, 5, 0, 0, 1, 16, 5, 10, 1}, N, 1, I, Q) Then
+            MessLbl.Text = "No Response"
+            Return
+        End If
+        ' Complex DFT of I + jQ; bin k of N at k * fs / N, shifted so 0 Hz sits in the centre.
+        For k = 0 To N - 1
+            Dim re As Double = 0, im As Double = 0
+            For t = 0 To N - 1
+                Dim a As Double = 2 * Math.PI * ((k * t) Mod N) / N
+                re += I(t) * Math.Cos(a) + Q(t) * Math.Sin(a)
+                im += Q(t) * Math.Cos(a) - I(t) * Math.Sin(a)
+            Next
+            mag((k + N \ 2) Mod N) = Math.Sqrt(re * re + im * im)
+        Next
+        mag(N \ 2) = 0
+        For k = 0 To N - 1
+            If mag(k) > peak Then
+                peak = mag(k)
+                pk = k
+            End If
+        Next
+        If Not LockVGain.Checked Or yHold = 0 Then yHold = peak
+        yGain = (PB1.Height - 10) / Math.Max(1, yHold)
+        If Not MultiTrace.Checked Then g.Clear(PB1.BackColor)
+        Dim span As Integer = N \ xZoom
+        Dim first As Integer = (N - span) \ 2
+        Dim w As Single = PB1.Width / span
+        g.DrawLine(Pens.Gray, PB1.Width \ 2, 0, PB1.Width \ 2, PB1.Height)
+        For k = first To first + span - 1
+            If mag(k) >= peak * SquelchUpDn.Value / 100 Then
+                g.FillRectangle(If(k = pk, Brushes.Green, Brushes.Red), (k - first) * w, CSng(PB1.Height - mag(k) * yGain), Math.Max(1, w - 1), CSng(mag(k) * yGain))
+            End If
+        Next
+        ' DSO rate index 3 is 62.5 us a sample.
+        MessLbl.Text = "Peak " & Format((pk - N \ 2) * 1000000 / 62.5 / N, "0 Hz")
+    End Sub
+
 End Class
