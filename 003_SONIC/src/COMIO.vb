@@ -66,6 +66,8 @@ Module COMIO
                     End If
                     Com.Close()
                 Catch ex As Exception
+                    ' A port that fails after opening is closed too, or the next name cannot be set.
+                    com_CLOSE()
                 End Try
             Next
         Else
@@ -217,7 +219,6 @@ Module COMIO
         dly = dly + size * (10000 / com_BAUDRATE)
         ' Drops stale bytes so only a reply to the latest write is counted.
         Com.ReadExisting()
-        Com.ReceivedBytesThreshold = size
         While (Com.BytesToRead < size)
             Threading.Thread.Sleep(15)
             dly -= 15
