@@ -5,13 +5,15 @@
  * as the one 0 byte that a half-duplex SDI-12 line echoes. And as on Windows, reading what is
  * there (SerialPort.ReadExisting) returns at once when nothing is: Mono first waits in poll()
  * without a timeout, so an endless poll on an empty serial line (pty or tty) reports it readable,
- * and the read of nothing returns 0. Other devices and calls are untouched.
+ * and the read of nothing returns 0. Other devices and calls, and programs other than Mono, are
+ * untouched, so it can be preloaded for a whole test run.
  *   gcc -shared -fPIC -o ptyline.so ptyline.c -ldl */
 #define _GNU_SOURCE
 #include <dlfcn.h>
 #include <errno.h>
 #include <poll.h>
 #include <stdarg.h>
+#include <string.h>
 #include <sys/ioctl.h>
 #include <sys/stat.h>
 #include <sys/sysmacros.h>
@@ -20,11 +22,25 @@
 static int line = TIOCM_CTS | TIOCM_DSR | TIOCM_CD;
 static int (*real_ioctl)(int, unsigned long, void *);
 
+/* Only a Mono process is served. */
+static int in_mono(void)
+{
+    static int mono = -1;
+    char exe[256];
+    ssize_t n;
+    if (mono < 0) {
+        n = readlink("/proc/self/exe", exe, sizeof exe - 1);
+        exe[n > 0 ? n : 0] = 0;
+        mono = strstr(exe, "mono") != NULL;
+    }
+    return mono;
+}
+
 /* Unix98 pty slaves have majors 136 to 143. */
 static int is_pty(int fd)
 {
     struct stat st;
-    return fstat(fd, &st) == 0 && S_ISCHR(st.st_mode) && major(st.st_rdev) >= 136 && major(st.st_rdev) <= 143;
+    return in_mono() && fstat(fd, &st) == 0 && S_ISCHR(st.st_mode) && major(st.st_rdev) >= 136 && major(st.st_rdev) <= 143;
 }
 
 int ioctl(int fd, unsigned long request, ...)
@@ -68,7 +84,7 @@ int poll(struct pollfd *fds, nfds_t nfds, int timeout)
         real_poll = (int (*)(struct pollfd *, nfds_t, int))dlsym(RTLD_NEXT, "poll");
     if (!real_ioctl)
         real_ioctl = (int (*)(int, unsigned long, void *))dlsym(RTLD_NEXT, "ioctl");
-    if (nfds == 1 && timeout < 0 && (fds[0].events & POLLIN) && isatty(fds[0].fd)
+    if (nfds == 1 && timeout < 0 && (fds[0].events & POLLIN) && in_mono() && isatty(fds[0].fd)
         && real_ioctl(fds[0].fd, FIONREAD, &waiting) == 0 && waiting == 0) {
         fds[0].revents = POLLIN;
         return 1;

@@ -386,6 +386,8 @@ class Device
         r[32] = S.Pcb;
         r[33] = 0;                      // release firmware
         Array.Copy(S.Cdt, 0, r, 34, 18);
+        // The flags report the logger as on (bit 1) only while a scheme is logging.
+        r[44] = (byte)(Logging ? r[44] | 2 : r[44] & ~2);
         Put32(r, 52, S.Scheme ? S.Tofl : 0);
         Put32(r, 56, Records * S.Lsiz);
         Put16(r, 60, S.Scheme ? S.Scan : 0xFFFF);

@@ -1,0 +1,79 @@
+Imports System.IO
+
+''' <summary>The device jobs of the main window, through SONIC's modules against the QSD stand-in.</summary>
+<Collection("QSD")>
+Public Class DeviceJobTests
+    ReadOnly qsd As QsdLine
+    ReadOnly Main As MF = QsdLine.Main
+
+    Public Sub New(ByVal qsd As QsdLine)
+        Me.qsd = qsd
+    End Sub
+
+    <Fact>
+    Public Sub Scan_FindsTheStandIn_ShowsItsStatus_AndNothingOnALineWithout()
+        COMIO.com_PORTNAME = "AUTO"
+        COMIO.com_TYPE = "AUTO"
+        COMIO.com_BAUDRATE = "AUTO"
+        Assert.True(SUBR.find_QSD())
+        Assert.StartsWith("Using /dev/ttyUSB", Main.ComState.Text)
+        Assert.Contains("12345", Main.SFData.Text)
+        Assert.Contains("Depth(U):", Main.SFLabel.Text)
+        Assert.Equal(5, Main.dev_TYPE)
+
+        COMIO.com_PORTNAME = qsd.Folder & "/nothing"
+        Assert.False(SUBR.find_QSD())
+        Assert.Equal("COM Port or QSD not-found. Check connection and try again", Main.ComState.Text)
+        qsd.Connect()
+    End Sub
+
+    <Fact>
+    Public Sub AddrMenu_AddressesTheQsdChosen()
+        qsd.Connect()
+        Main.QSD2ToolStripMenuItem.PerformClick()
+        Assert.Equal("&ADDR 2", Main.ADDmi.Text)
+        Assert.NotEqual(0, COMIO.Com_Ping(1))
+        Main.QSD0ToolStripMenuItem.PerformClick()
+        Assert.Equal(0, COMIO.Com_Ping(1))
+    End Sub
+
+    <Fact>
+    Public Sub Program_Initialise_Unload_ThenASecondUnloadAppendsOnlyNewRecords()
+        qsd.Connect()
+        Dim scheme As String = QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"
+        Dialogs.Answer(Sub() Assert.True(SUBR.file_SCHEME(scheme)), "OK")
+        Assert.Equal("SCHEME - Loaded", Main.LBBot.Text)
+        Dialogs.Answer(Sub() Assert.True(SUBR.file_INILG()), "OK")
+        Assert.Equal("SCHEME - Initialised", Main.LBBot.Text)
+        Threading.Thread.Sleep(4500)
+
+        Dim first As Integer = SUBR.file_UNLOAD("")
+        Dim sfd As String = Main.SFDPath & "/TESTSCH_12345.sfd"
+        Dim head As Integer = 128 + SUBR.byteto16(File.ReadAllBytes(sfd), SUBR.C_LGSZ)
+        Assert.Equal(head + first, CInt(New FileInfo(sfd).Length))
+        Assert.True(first >= 2 * 14 And first Mod 14 = 0)
+        Threading.Thread.Sleep(4500)
+        Dim second As Integer = SUBR.file_UNLOAD("")
+        Assert.True(second >= 2 * 14)
+        Dim data() As Byte = File.ReadAllBytes(sfd)
+        Assert.Equal(head + first + second, data.Length)
+        ' The header keeps the device byte count unloaded; records follow on every 2 s.
+        Assert.Equal(first + second, CInt(SUBR.byteto32(data, SUBR.U_UBUF)))
+        Assert.Equal(SUBR.byteto32(data, head + first - 14) + 2UI, SUBR.byteto32(data, head + first))
+    End Sub
+
+    <Fact>
+    Public Sub SetClock_SetsTheQsdClock_OnlyWhileTheLoggerIsStopped()
+        qsd.Connect()
+        If Main.LBBot.Text <> "" Then Main.LBBot.Text = ""
+        Dialogs.Answer(Sub() SUBR.set_CLOCK(), "OK")
+        Assert.True(SUBR.GetStatus())
+        If (Main.dev_FLG And 2) <> 0 Then
+            Assert.Contains("CLOCK - Set error", Dialogs.Captions.Last())
+        Else
+            Assert.Equal("CLOCK - Set", Main.LBBot.Text)
+        End If
+        Assert.Equal(0, SUBR.get_INFO())
+        Assert.InRange(CLng(SUBR.byteto32(COMIO.RBUF, 12)) - SUBR.toEpoch(Date.Now, "LOCAL"), -2, 2)
+    End Sub
+End Class
