@@ -63,17 +63,63 @@ Public Class DeviceJobTests
     End Sub
 
     <Fact>
-    Public Sub SetClock_SetsTheQsdClock_OnlyWhileTheLoggerIsStopped()
+    Public Sub SetClock_SetsTheQsdClock_AndIsRefusedWhileTheLoggerRuns()
         qsd.Connect()
-        If Main.LBBot.Text <> "" Then Main.LBBot.Text = ""
-        Dialogs.Answer(Sub() SUBR.set_CLOCK(), "OK")
-        Assert.True(SUBR.GetStatus())
-        If (Main.dev_FLG And 2) <> 0 Then
-            Assert.Contains("CLOCK - Set error", Dialogs.Captions.Last())
-        Else
-            Assert.Equal("CLOCK - Set", Main.LBBot.Text)
-        End If
+        Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+        Assert.True(Settings.update_CDT("10 253 0"))
+        SUBR.set_CLOCK()
+        Assert.Equal("CLOCK - Set", Main.LBBot.Text)
         Assert.Equal(0, SUBR.get_INFO())
         Assert.InRange(CLng(SUBR.byteto32(COMIO.RBUF, 12)) - SUBR.toEpoch(Date.Now, "LOCAL"), -2, 2)
+
+        Assert.True(Settings.update_CDT("10 255 2"))
+        Dialogs.Answer(Sub() SUBR.set_CLOCK(), "OK")
+        Assert.Equal("CLOCK - Set error", Dialogs.Captions.Last())
+    End Sub
+End Class
+
+<Collection("QSD")>
+Public Class DeviceJobTests2
+    ReadOnly qsd As QsdLine
+    ReadOnly Main As MF = QsdLine.Main
+    ReadOnly data As String = QsdLine.Root & "/003_SONIC/tests/data/"
+
+    Public Sub New(ByVal qsd As QsdLine)
+        Me.qsd = qsd
+        qsd.Connect()
+    End Sub
+
+    <Fact>
+    Public Sub Status_RefreshTimerUpdatesIt_AndLogsShowsTheLastRecords()
+        Dialogs.Answer(Sub() SUBR.file_SCHEME(data & "TESTSCH.ldr"), "OK")
+        Threading.Thread.Sleep(2500)
+        Main.SFR_logCB.Checked = True
+        Main.SFRefreshTimer.Enabled = False
+        Main.test_MODE()
+        Dialogs.Pump(1500)
+        Main.test_MODE()
+        Assert.Contains("TESTSCH", Main.SFData.Text)
+        Dim rows() As String = Main.LOGS.Text.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.StartsWith("Date      Time", rows(0))
+        Assert.Matches("^\d\d/\d\d/\d\d  \d\d:\d\d:\d\d  +\d+ +\d+ +[\d.]+ +[\d.]+$", rows(2))
+    End Sub
+
+    <Fact>
+    Public Sub FirmwareUpgrade_FromTiTxtAndFromSeb()
+        Dialogs.Answer(Sub() SUBR.file_PROM("", ""), data & "QSD_REV3_24.txt", "OK")
+        Assert.Equal("FIRMWARE UPDATE - Completed", Main.LBBot.Text)
+        Assert.Contains("firmware, 720 bytes received", qsd.Last("received"))
+        Dialogs.Answer(Sub() SUBR.file_PROM("", ""), data & "QSD_REV3_24.seb", "OK")
+        Assert.Equal("FIRMWARE UPDATE - Completed", Main.LBBot.Text)
+        Assert.Contains("encrypted firmware, 3 blocks received", qsd.Last("received"))
+    End Sub
+
+    <Fact>
+    Public Sub LevelAdjust_ShowsTheTilt()
+        Level.Show()
+        Level.SoundBT.PerformClick()
+        Dialogs.Pump(800)
+        Level.RetBut.PerformClick()
+        Assert.Equal("X-Axis 4  Y-Axis -2 - LEFT DOWN", Main.LBBot.Text)
     End Sub
 End Class

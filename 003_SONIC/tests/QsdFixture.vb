@@ -22,6 +22,7 @@ Public Class QsdLine
         Directory.CreateDirectory(Folder)
         If options.StartsWith("--site") Then
             qsd = Start("dotnet", Root & "/stubs/qsd/bin/Debug/net10.0/qsd.dll --state " & Folder & "/state.json " & options)
+            Port = ""
         Else
             Dim n As Integer = 0
             While File.Exists("/dev/ttyUSB" & n) Or Directory.Exists("/dev/ttyUSB" & n)
@@ -39,6 +40,12 @@ Public Class QsdLine
         End While
         Main.SFDPath = Folder & "/QSD"
         Main.com_ADDR = 0
+        ' The main window is shown as SONIC shows it; the test host's own command line must not
+        ' start the StarlogV4 command, so its timer is stopped before any message is handled.
+        If Not Main.Visible Then
+            Main.Show()
+            Main.StarlogV4.Enabled = False
+        End If
     End Sub
 
     Private Function Start(ByVal file As String, ByVal args As String) As Process
@@ -107,7 +114,8 @@ Public Module Dialogs
         AddHandler t.Tick, Sub()
                                For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
                                    Dim name As String = f.GetType().Name
-                                   If name <> "MessageBoxForm" And name <> "DialogForm" And Not name.Contains("InputBox") Then Continue For
+                                   ' Mono's InputBox is a plain Form with a TextBox.
+                                   If name <> "MessageBoxForm" And name <> "DialogForm" And f.GetType() IsNot GetType(Form) Then Continue For
                                    Captions.Add(f.Text)
                                    Dim a As String = If(queue.Count > 0, queue.Dequeue(), "OK")
                                    If name = "DialogForm" Then
@@ -137,4 +145,58 @@ Public Module Dialogs
             Thread.Sleep(20)
         End While
     End Sub
+End Module
+
+''' <summary>SONIC's default form instances, the ones its modules use.</summary>
+Public Module SonicForms
+    Public ReadOnly Property Settings As SONIC.Settings
+        Get
+            Return SONIC.My.MyProject.Forms.Settings
+        End Get
+    End Property
+    Public ReadOnly Property Config As SONIC.Config
+        Get
+            Return SONIC.My.MyProject.Forms.Config
+        End Get
+    End Property
+    Public ReadOnly Property SDI12Config As SONIC.SDI12Config
+        Get
+            Return SONIC.My.MyProject.Forms.SDI12Config
+        End Get
+    End Property
+    Public ReadOnly Property SDI12 As SONIC.SDI12
+        Get
+            Return SONIC.My.MyProject.Forms.SDI12
+        End Get
+    End Property
+    Public ReadOnly Property Diagnostic As SONIC.Diagnostic
+        Get
+            Return SONIC.My.MyProject.Forms.Diagnostic
+        End Get
+    End Property
+    Public ReadOnly Property Spectrum As SONIC.Spectrum
+        Get
+            Return SONIC.My.MyProject.Forms.Spectrum
+        End Get
+    End Property
+    Public ReadOnly Property Level As SONIC.Level
+        Get
+            Return SONIC.My.MyProject.Forms.Level
+        End Get
+    End Property
+    Public ReadOnly Property Flow As SONIC.Flow
+        Get
+            Return SONIC.My.MyProject.Forms.Flow
+        End Get
+    End Property
+    Public ReadOnly Property Calibration As SONIC.Calibration
+        Get
+            Return SONIC.My.MyProject.Forms.Calibration
+        End Get
+    End Property
+    Public ReadOnly Property GC As SONIC.GC
+        Get
+            Return SONIC.My.MyProject.Forms.GC
+        End Get
+    End Property
 End Module
