@@ -105,13 +105,14 @@ Public Class Spectrum
             MessLbl.Text = "No Response"
             Return
         End If
-        ' Complex DFT of I + jQ; bin k of N at k * fs / N, shifted so 0 Hz sits in the centre.
+        ' Complex DFT of I - jQ, as forward flow turns I/Q clockwise (PWD_process counts that
+        ' positive); bin k of N at k * fs / N, shifted so 0 Hz sits in the centre.
         For k = 0 To N - 1
             Dim re As Double = 0, im As Double = 0
             For t = 0 To N - 1
                 Dim a As Double = 2 * Math.PI * ((k * t) Mod N) / N
-                re += I(t) * Math.Cos(a) + Q(t) * Math.Sin(a)
-                im += Q(t) * Math.Cos(a) - I(t) * Math.Sin(a)
+                re += I(t) * Math.Cos(a) - Q(t) * Math.Sin(a)
+                im -= I(t) * Math.Sin(a) + Q(t) * Math.Cos(a)
             Next
             mag((k + N \ 2) Mod N) = Math.Sqrt(re * re + im * im)
         Next

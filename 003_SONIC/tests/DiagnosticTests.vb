@@ -1,0 +1,165 @@
+Imports System.IO
+Imports System.Reflection
+
+''' <summary>The DSO diagnostic window, the Doppler spectrum, the flow profile and calibration windows.</summary>
+<Collection("QSD")>
+Public Class DiagnosticTests
+    ReadOnly qsd As QsdLine
+    ReadOnly Main As MF = QsdLine.Main
+
+    Public Sub New(ByVal qsd As QsdLine)
+        Me.qsd = qsd
+        qsd.Connect()
+    End Sub
+
+    ''' <summary>A private member of the Diagnostic form: a method called, or a field read.</summary>
+    Private Function Member(ByVal name As String, ParamArray args() As Object) As Object
+        Dim t As Type = GetType(SONIC.Diagnostic)
+        Dim m As MethodInfo = t.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        If m IsNot Nothing Then Return m.Invoke(Diagnostic, args)
+        Dim f As FieldInfo = t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+        If args.Length > 0 Then f.SetValue(Diagnostic, args(0))
+        Return f.GetValue(Diagnostic)
+    End Function
+
+    ''' <summary>The number after the label in the Message text, e.g. "Velocity  512 mm/s".</summary>
+    Private Function Reading(ByVal label As String) As Double
+        Dim line As String = Diagnostic.Message.Text.Split({vbCrLf}, StringSplitOptions.None).First(Function(l) l.StartsWith(label))
+        Return Val(line.Substring(label.Length).Trim())
+    End Function
+
+    ''' <summary>The tone (Hz) and velocity (mm/s) the stand-in put in its last DSO window.</summary>
+    Private Function Tone() As Double()
+        Dim m = Text.RegularExpressions.Regex.Match(qsd.Last("DSO channel"), "tone (-?\d+) Hz \((-?\d+) mm/s\)")
+        Return {Val(m.Groups(1).Value), Val(m.Groups(2).Value)}
+    End Function
+
+    <Fact>
+    Public Sub Fft_FindsTheTonesBin_AndAVelocityNearTheStandIns()
+        Diagnostic.Show()
+        Diagnostic.DSO.PerformClick()
+        Assert.Equal(512, CType(Member("REX"), Double()).Length)
+        Diagnostic.FFTButton.PerformClick()
+        Dim binHz As Double = Reading("BinResl")
+        Assert.InRange(Reading("DopShift") - Tone()(0), -2 * binHz, 2 * binHz)
+        Assert.InRange(Reading("Velocity") - Tone()(1), -2 * binHz * 0.4282, 2 * binHz * 0.4282)
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub FftWindow_MoveAverage_PostFilter()
+        Diagnostic.Show()
+        Member("FFT_Window", "RECTANGLE", 4, 1)
+        Assert.Equal({1.0, 1.0, 1.0, 1.0}, CType(Member("WIN"), Double()))
+        Member("FFT_Window", "HANN", 9, 1)
+        Dim w() As Double = CType(Member("WIN"), Double())
+        Assert.Equal(0, w(0), 6)
+        Assert.Equal(w(1), w(7), 6)
+        Assert.Equal(1.08, w(4), 6)
+        Member("FFT_Window", "NOTCH", 3, 1)
+        Assert.Equal({0.0, 0.0, 0.0}, CType(Member("WIN"), Double()))
+
+        ' A 5-point moving average spreads an impulse over five bins of a fifth each.
+        Dim r(99) As Double
+        r(50) = 10
+        Member("REX", r)
+        Diagnostic.AvTB.Text = "5"
+        Diagnostic.FltBox.Text = "MOVING AVG"
+        Member("FFT_MoveAverage")
+        r = CType(Member("REX"), Double())
+        Assert.Equal({0.0, 2.0, 2.0, 2.0, 2.0, 2.0, 0.0}, r.Skip(47).Take(7).ToArray())
+
+        ' The post filter weighs the first bins with the rising half of the window and clears bin 0.
+        Dim flat(99) As Double
+        For n = 0 To 99
+            flat(n) = 1
+        Next
+        Member("REX", flat)
+        Diagnostic.PostHpfBinsTB.Text = "10"
+        Diagnostic.WinBox.Text = "TRIANGLE"
+        Member("FFT_PostFilter")
+        r = CType(Member("REX"), Double())
+        Assert.Equal(0, r(0))
+        Assert.True(r(1) < r(5) And r(5) < r(9) And r(9) < 1)
+        Assert.Equal(1, r(10))
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub Pwd_PhaseShiftGivesTheSignAndVelocityOfTheGateBin()
+        Diagnostic.Show()
+        Diagnostic.DSO.PerformClick()
+        Diagnostic.Chan1.Value = 3
+        Assert.True(Diagnostic.PWGroup.Visible)
+        Diagnostic.PWDdisplay.Text = "TIME DOMAIN"
+        Diagnostic.PWDdisplay.Text = "PHASE SHIFT"
+        Assert.True(Tone()(1) > 0)
+        Assert.True(Reading("Phase Shift") > 0)
+        Assert.InRange(Reading("Velocity") - Tone()(1), -15, 15)
+        Diagnostic.Chan1.Value = 4
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub CsvWindow_WrittenAndReadBack_AndTheDeviceButtons()
+        Dim csv As String = qsd.Folder & "/window.csv"
+        Diagnostic.Show()
+        Diagnostic.DSO.PerformClick()
+        Dim i() As Double = CType(Member("REX"), Double()).ToArray()
+        Dialogs.Answer(Sub() Diagnostic.RECcsv.PerformClick(), csv)
+        Member("REX", New Double() {})
+        Dialogs.Answer(Sub() Diagnostic.Readcsv.PerformClick(), csv)
+        Assert.Equal("window.csv", Diagnostic.Readcsv.Text)
+        Assert.Equal(i, CType(Member("REX"), Double()))
+        Diagnostic.Readcsv.PerformClick()
+        Assert.Equal("DIRECT", Diagnostic.Readcsv.Text)
+
+        Diagnostic.Sleep.PerformClick()
+        Assert.Equal("QSD Sleeping", Diagnostic.Message.Text)
+        Diagnostic.Wake.PerformClick()
+        Assert.Equal("QSD Awake", Diagnostic.Message.Text)
+        Diagnostic.CommsTest.PerformClick()
+        Assert.Equal("Comms Test" & vbCrLf & "10 of 10 frames OK", Diagnostic.Message.Text)
+        Diagnostic.CRC.PerformClick()
+        Assert.StartsWith("Firmware CRC ", Diagnostic.Message.Text)
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub DopplerSpectrum_PeaksAtTheTone()
+        Spectrum.Show()
+        Dialogs.Pump(1500)
+        Assert.InRange(Val(Spectrum.MessLbl.Text.Substring(5)) - Tone()(0), -40, 40)
+        Assert.Equal(9, Spectrum.RTDBox.Text.Trim().Split(" "c).Length)
+        Spectrum.RetButton.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub FlowProfile_ShowsTheStandInsBins()
+        Flow.Show()
+        Dialogs.Pump(800)
+        Assert.Equal(qsd.Last("profile").Substring(qsd.Last("profile").IndexOf("profile") + 8), String.Join(" ", Flow.profile))
+        Assert.Equal(16, Flow.profile.Length)
+        Flow.RetButton.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub Calibration_GainFromAnEnteredReference_GoesToTheTableAndTheQsd()
+        Settings.Show()
+        Calibration.Show()
+        Dim row As List(Of Control) = Calibration.PNL1.Controls.Cast(Of Control).Skip(0).Take(5).ToList()
+        Dim reading As Double = Val(row(2).Text.Substring(8))
+        Dim gain As Double = Val(row(1).Text)
+        row(3).Text = CStr(Math.Round(reading * 1.1))
+        CType(row(4), Button).PerformClick()
+        Assert.InRange(SUBR.byteto16(Settings.CDT, 38), gain * 1.1 - 20, gain * 1.1 + 20)
+        Calibration.RetButton.PerformClick()
+        Dialogs.Answer(Sub() Settings.WriteCDT.PerformClick(), "OK")
+        Dim stored As Integer = SUBR.byteto16(Settings.CDT, 38)
+        Settings.Close()
+        Assert.True(Settings.get_CDT())
+        Assert.Equal(stored, CInt(SUBR.byteto16(Settings.CDT, 38)))
+        Assert.True(SUBR.GetStatus())
+        Assert.InRange(Main.dev_UDepth / reading, 1.09, 1.11)
+    End Sub
+End Class

@@ -1,0 +1,64 @@
+Imports System.IO
+
+''' <summary>GRAPH.file_DISPLAY's TEXT and .CSV rows from an .sfd that an unload from the stand-in wrote.</summary>
+<Collection("QSD")>
+Public Class DisplayTests
+    ReadOnly qsd As QsdLine
+    ReadOnly Main As MF = QsdLine.Main
+    ReadOnly sfd As String
+
+    Public Sub New(ByVal qsd As QsdLine)
+        Me.qsd = qsd
+        qsd.Connect()
+        sfd = Main.SFDPath & "/TESTSCH_12345.sfd"
+        If Not File.Exists(sfd) Then
+            Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+            Threading.Thread.Sleep(6500)
+            SUBR.file_UNLOAD("")
+        End If
+    End Sub
+
+    ''' <summary>The test scheme's records as the stand-in logged them: time, depth, velocity, flow, temperature.</summary>
+    Private Function Logged() As List(Of String)
+        Dim b() As Byte = File.ReadAllBytes(sfd)
+        Dim rows As New List(Of String)
+        For r As Integer = 128 + SUBR.byteto16(b, SUBR.C_LGSZ) To b.Length - 14 Step 14
+            rows.Add(Format(SUBR.fromEpoch(SUBR.byteto32(b, r)), Main.DateFormat & Main.TimeFormat) & "," & SUBR.byteto16S(b, r + 4) & "," &
+                     SUBR.byteto16S(b, r + 6) & "," & Format(SUBR.byteto32S(b, r + 8) * 0.1, "####0.0") & "," & Format(SUBR.byteto16S(b, r + 12) * 0.1, "#0.0"))
+        Next
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub Text_ListsEveryRecordWithItsTimeAndValues()
+        GRAPH.file_DISPLAY("TEXT", sfd, "", 0)
+        Dim lines() As String = Main.LOGS.Text.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("Date      Time                Depth       Velocity           Flow    Temperature", lines(0))
+        Dim rows As List(Of String) = lines.Skip(2).Select(Function(l) System.Text.RegularExpressions.Regex.Replace(l.Substring(20).Trim(), " +", ",")).ToList()
+        Assert.Equal(Logged().Select(Function(l) l.Substring(l.IndexOf(",") + 1)), rows)
+        Assert.Equal(Logged().Select(Function(l) l.Substring(0, l.IndexOf(","))), lines.Skip(2).Select(Function(l) l.Substring(0, 18)))
+    End Sub
+
+    <Fact>
+    Public Sub Csv_WritesTheRows_AndACountKeepsTheLastBytesOnly()
+        Dim csv As String = qsd.Folder & "/all.csv"
+        GRAPH.file_DISPLAY(".CSV", sfd, csv, 0)
+        Dim lines() As String = File.ReadAllLines(csv)
+        Assert.Equal("Date Time,Depth (mm),Velocity (mm/s),Flow (l/s),Temperature (C)", lines(0))
+        Assert.Equal(Logged(), lines.Skip(1))
+
+        GRAPH.file_DISPLAY(".CSV", sfd, qsd.Folder & "/last.csv", 28)
+        Assert.Equal(Logged().Skip(Logged().Count - 2), File.ReadAllLines(qsd.Folder & "/last.csv").Skip(1))
+    End Sub
+
+    <Fact>
+    Public Sub AFileWithNoRecords_GivesTheHeadingsOnly()
+        Dim b() As Byte = File.ReadAllBytes(sfd)
+        Dim empty As String = qsd.Folder & "/empty.sfd"
+        File.WriteAllBytes(empty, b.Take(128 + SUBR.byteto16(b, SUBR.C_LGSZ)).ToArray())
+        GRAPH.file_DISPLAY(".CSV", empty, qsd.Folder & "/empty.csv", 0)
+        Assert.Single(File.ReadAllLines(qsd.Folder & "/empty.csv"))
+        GRAPH.file_DISPLAY("TEXT", empty, "", 0)
+        Assert.Equal(2, Main.LOGS.Text.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Length)
+    End Sub
+End Class
