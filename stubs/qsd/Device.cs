@@ -257,7 +257,7 @@ class Device
             case 1: // COMTST: echo
                 return f;
             case 9: // GETINF: the info block, or [chn, siz] channel reads
-                return f.Length == 12 ? Info() : Chans(f[2], f[3]);
+                return f.Length == 12 ? Info(f[0]) : Chans(f[0], f[2], f[3]);
             case 2: // GETMEM [size16, addr32]
                 {
                     int size = Get16(f, 2), addr = (int)Get32(f, 4);
@@ -373,10 +373,10 @@ class Device
 
     void SetClock(byte[] f) => S.ClockOffset = Get32(f, 2) - LocalEpoch;
 
-    byte[] Info()
+    byte[] Info(byte address)
     {
         var r = new byte[134];
-        r[0] = Address;
+        r[0] = address;
         r[1] = 9;
         Put32(r, 12, Now);
         Put16(r, 16, measurements);
@@ -405,10 +405,10 @@ class Device
     }
 
     /// <summary>GETINF [chn, siz]: 2 the current channels, 5 ("LGR") the logger values, 7 ("BK0") the profile.</summary>
-    byte[] Chans(int chn, int siz)
+    byte[] Chans(byte address, int chn, int siz)
     {
         var r = new byte[4 + siz];
-        r[0] = Address;
+        r[0] = address;
         r[1] = 9;
         r[2] = (byte)chn;
         r[3] = (byte)siz;
