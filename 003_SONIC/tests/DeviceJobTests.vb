@@ -40,8 +40,7 @@ Public Class DeviceJobTests
     <Fact>
     Public Sub Program_Initialise_Unload_ThenASecondUnloadAppendsOnlyNewRecords()
         qsd.Connect()
-        Dim scheme As String = QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"
-        Dialogs.Answer(Sub() Assert.True(SUBR.file_SCHEME(scheme)), "OK")
+        qsd.Program()
         Assert.Equal("SCHEME - Loaded", Main.LBBot.Text)
         Dialogs.Answer(Sub() Assert.True(SUBR.file_INILG()), "OK")
         Assert.Equal("SCHEME - Initialised", Main.LBBot.Text)
@@ -65,7 +64,7 @@ Public Class DeviceJobTests
     <Fact>
     Public Sub SetClock_SetsTheQsdClock_AndIsRefusedWhileTheLoggerRuns()
         qsd.Connect()
-        Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+        qsd.Program()
         Assert.True(Settings.update_CDT("10 253 0"))
         SUBR.set_CLOCK()
         Assert.Equal("CLOCK - Set", Main.LBBot.Text)
@@ -91,7 +90,7 @@ Public Class DeviceJobTests2
 
     <Fact>
     Public Sub Status_RefreshTimerUpdatesIt_AndLogsShowsTheLastRecords()
-        Dialogs.Answer(Sub() SUBR.file_SCHEME(data & "TESTSCH.ldr"), "OK")
+        qsd.Program()
         Threading.Thread.Sleep(2500)
         Main.SFR_logCB.Checked = True
         Main.SFRefreshTimer.Enabled = False

@@ -145,15 +145,20 @@ Public Class DiagnosticTests
 
     <Fact>
     Public Sub Calibration_GainFromAnEnteredReference_GoesToTheTableAndTheQsd()
+        Assert.True(SUBR.GetStatus())
+        Main.AdvanceMode = True
         Settings.Show()
-        Calibration.Show()
-        Dim row As List(Of Control) = Calibration.PNL1.Controls.Cast(Of Control).Skip(0).Take(5).ToList()
-        Dim reading As Double = Val(row(2).Text.Substring(8))
-        Dim gain As Double = Val(row(1).Text)
-        row(3).Text = CStr(Math.Round(reading * 1.1))
-        CType(row(4), Button).PerformClick()
+        Dim reading, gain As Double
+        ' Through CALIBRATE, as a user opens it, so Settings shows the new table when it closes.
+        Dialogs.Work(GetType(SONIC.Calibration), Sub(f)
+                                                     Dim row As List(Of Control) = CType(f, SONIC.Calibration).PNL1.Controls.Cast(Of Control).Take(5).ToList()
+                                                     reading = Val(row(2).Text.Substring(8))
+                                                     gain = Val(row(1).Text)
+                                                     row(3).Text = CStr(Math.Round(reading * 1.1))
+                                                     CType(row(4), Button).PerformClick()
+                                                     CType(f, SONIC.Calibration).RetButton.PerformClick()
+                                                 End Sub, Sub() Settings.CALIBbutton.PerformClick())
         Assert.InRange(SUBR.byteto16(Settings.CDT, 38), gain * 1.1 - 20, gain * 1.1 + 20)
-        Calibration.RetButton.PerformClick()
         Dialogs.Answer(Sub() Settings.WriteCDT.PerformClick(), "OK")
         Dim stored As Integer = SUBR.byteto16(Settings.CDT, 38)
         Settings.Close()

@@ -12,7 +12,7 @@ Public Class DisplayTests
         qsd.Connect()
         sfd = Main.SFDPath & "/TESTSCH_12345.sfd"
         If Not File.Exists(sfd) Then
-            Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+            qsd.Program()
             Threading.Thread.Sleep(6500)
             SUBR.file_UNLOAD("")
         End If

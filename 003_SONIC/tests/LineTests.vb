@@ -118,7 +118,7 @@ Public Class StarlogV4Tests
     Public Sub New(ByVal qsd As QsdLine)
         Me.qsd = qsd
         qsd.Connect()
-        Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+        qsd.Program()
         COMIO.com_CLOSE()
     End Sub
 

@@ -64,11 +64,26 @@ Public Class QsdLine
         End SyncLock
     End Function
 
+    ''' <summary>
+    ''' Loads the test scheme. Its old .sfd is renamed with the minute, so names taken this minute
+    ''' are cleared first.
+    ''' </summary>
+    Public Sub Program()
+        If Directory.Exists(Main.SFDPath) Then
+            For Each f In Directory.GetFiles(Main.SFDPath, "TESTSCH_12345_*.sfd")
+                File.Delete(f)
+            Next
+        End If
+        Dialogs.Answer(Sub() Assert.True(SUBR.file_SCHEME(Root & "/003_SONIC/tests/data/TESTSCH.ldr")), "OK")
+    End Sub
+
     ''' <summary>Opens SONIC's port on this line, as find_QSD does after a scan.</summary>
     Public Sub Connect(Optional ByVal type As String = "RS-485")
         COMIO.com_PORTNAME = Port
         COMIO.com_TYPE = type
         COMIO.com_BAUDRATE = "AUTO"
+        ' The refresh timer stays off unless a test starts it.
+        Main.SFRefreshTimer.Enabled = False
         Assert.True(SUBR.find_QSD())
     End Sub
 
@@ -134,6 +149,24 @@ Public Module Dialogs
             action()
         Finally
             t.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>Runs work on the first shown form of type t that the action opens, as a user would.</summary>
+    Public Sub Work(ByVal t As Type, ByVal work As Action(Of Form), ByVal action As Action)
+        Dim done As Boolean = False
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 150}
+        AddHandler timer.Tick, Sub()
+                                   Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(o) o.GetType() Is t And o.Visible)
+                                   If f Is Nothing Or done Then Return
+                                   done = True
+                                   work(f)
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
         End Try
     End Sub
 

@@ -91,7 +91,7 @@ Public Class RuleTests
     <Fact>
     Public Sub FileUnload_SchemeMismatchAndReinitialised_RenameTheOldFile()
         qsd.Connect()
-        Dialogs.Answer(Sub() SUBR.file_SCHEME(QsdLine.Root & "/003_SONIC/tests/data/TESTSCH.ldr"), "OK")
+        qsd.Program()
         Threading.Thread.Sleep(2500)
         Dim sfd As String = Main.SFDPath & "/TESTSCH_12345.sfd"
         If File.Exists(sfd) Then File.Delete(sfd)

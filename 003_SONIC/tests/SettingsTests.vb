@@ -103,6 +103,8 @@ Public Class SettingsTests
         Assert.Equal("yyyy-MM-dd ", Main.DateFormat)
         Assert.True(Main.FactoryMode)
         COMIO.com_PARITY = 0
+        Main.DateFormat = "dd/MM/yy  "
+        File.Delete(Main.SFCFile)
     End Sub
 
     <Fact>
