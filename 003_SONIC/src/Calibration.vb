@@ -79,8 +79,8 @@ Public Class Calibration
     End Sub
 
     ''' <summary>
-    ''' New gain = gain * true value / reading. With gain 10000, a reading of 980 mm and a true
-    ''' 1000 mm, the gain becomes 10204.
+    ''' New gain = gain * true value / reading. With gain 1000, a reading of 980 mm and a true
+    ''' 1000 mm, the gain becomes 1020.
     ''' </summary>
     Private Sub SetButton_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim n As Integer = CType(sender, Button).Tag

@@ -23,7 +23,8 @@ Public Class GC
     Private Sub BackB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackB.Click
         ' Steps back one screen. For example, with Xwd 200, Xdv 2 and lsiz 8, CBUF moves back
         ' 3200.
-        CBUF = HBUF - Xwd * Xdv * lsiz
+        ' A step back past the start stops at 0 (CBUF is unsigned), then the clamp below.
+        CBUF = Math.Max(HBUF - Xwd * Xdv * lsiz, 0)
         TCUR = TOHL - Xwd * Xdv * lint
         ' Clamp the buffer position and the time together so they stay a matching pair.
         If CBUF < HEAD Then
@@ -39,7 +40,7 @@ Public Class GC
 
     Private Sub EndB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EndB.Click
         ' Backs up one screen from LBUF so that the last screen is shown.
-        CBUF = LBUF - Xwd * Xdv * lsiz
+        CBUF = Math.Max(LBUF - Xwd * Xdv * lsiz, 0)
         TCUR = TOLU - Xwd * Xdv * lint
         If CBUF < HEAD Then
             CBUF = HEAD

@@ -108,19 +108,19 @@ class Device
         Put16(c, 12, 0x0F1F);           // ultrasonic depth and CW velocity enables
         Put32(c, 14, S.Serial);
         Put16(c, 36, 0);                // U.Offset mm
-        Put16(c, 38, 10000);            // U.Gain
+        Put16(c, 38, 1000);             // U.Gain, 1000 = 1.0
         Put16(c, 40, 125);              // post filter bins
-        Put16(c, 42, 10000);            // CW gain
+        Put16(c, 42, 1000);             // CW gain
         c[46] = 20;                     // SOS temperature coefficient
         Put16(c, 48, 0); c[49] = 0;     // 9600 8-N-1
-        Put16(c, 50, 10000);            // conductivity gain
+        Put16(c, 50, 1000);             // conductivity gain
         Put16(c, 54, 250);              // reference temperature
         Put16(c, 66, 1100);             // low battery, cV
         Put16(c, 68, 50); Put16(c, 70, 20); Put16(c, 72, 800);
         c[90] = (byte)'0'; c[91] = 4; c[92] = 2; c[93] = 3; c[94] = 0; c[95] = 1;   // SDI-12: depth, velocity, temp, battery
-        Put16(c, 110, 10000);           // P.Gain
+        Put16(c, 110, 1000);            // P.Gain
         Put16(c, 112, 0);               // P.Offset mm
-        Put16(c, 114, 10000);           // barometer gain
+        Put16(c, 114, 1000);            // barometer gain
         c[116] = 5; c[117] = 3; c[118] = 10; c[119] = 30; c[121] = 50; Put16(c, 122, 100);
         c[0x80] = 0x80;
         Put16(c, 0x8A, 128);            // segment D size that the CRC covers
@@ -165,7 +165,7 @@ class Device
         };
     }
 
-    double Gain(int offset) => Get16(S.Cdt, offset) / 10000.0;
+    double Gain(int offset) => Get16(S.Cdt, offset) / 1000.0;
 
     /// <summary>The 32-byte current channel block (C_CHANS), the settings' gains and offsets applied.</summary>
     public byte[] Channels()
