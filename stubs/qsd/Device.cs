@@ -226,7 +226,6 @@ class Device
                     "level" or "stage" => p["depth"],
                     _ => p[key],
                 };
-                if (label == "atime") value = t;
                 value = Math.Round((value - offset) / (gain == 0 ? 1 : gain));
             }
             long raw = (long)value;
