@@ -31,6 +31,15 @@ namespace BablestarTester.Tests
             standIn.OutputDataReceived += (s, e) => { if (e.Data != null) lock (said) said.Add(e.Data); };
             standIn.BeginOutputReadLine();
             while (!Said().Any()) Thread.Sleep(50);
+            // The stand-in's first answer can outlast Bablestar's half-second window on a busy
+            // machine, so one exchange is made before a test is timed.
+            for (int tries = 0; ; tries++)
+            {
+                var b = Open();
+                try { b.ReadHSIO(); break; }
+                catch (NoResponseException) when (tries < 10) { }
+                finally { b.Stop(); }
+            }
         }
 
         public string[] Said()
