@@ -214,9 +214,7 @@ namespace BablestarTester
                 {
                     val = val - 65535 - 1;
                 }
-                // The step is i rather than i / 2, so the target register advances by two per
-                // channel.
-                setValue(registers, 30002 + addr + i, val.ToString());
+                setValue(registers, 30003 + addr + i / 2, val.ToString());
             }
             return registers;
         }

@@ -101,7 +101,7 @@ namespace BablestarTester.Tests
             Assert.Equal(new[] { (1, 3) }, progress);
             Assert.Equal(7, registers.Count);
             var expected = bridge.LastMeasurement().Select(v => ((int)Math.Round(v * 10)).ToString()).ToArray();
-            Assert.Equal(expected, registers.Where(r => r.InterprettedValue != "").Select(r => r.InterprettedValue));
+            Assert.Equal(expected.Select((v, k) => (30051 + k, v)), registers.Where(r => r.InterprettedValue != "").Select(r => (r.Address, r.InterprettedValue)));
             Assert.StartsWith("-", expected[1]);
         }
 
