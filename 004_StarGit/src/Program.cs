@@ -225,9 +225,9 @@ namespace StarGit
         string localVersion = getLocalVersion();
 
         // Step 3) Get latest revision
-        var commits = repo.Commits.ToList();
-        // Takes the first commit in the order the commit listing returns it, with no branch
-        // filter; an empty list makes commits[0] throw, which the catch below reports.
+        var commits = repo.GetCommits(_branch).ToList();
+        // Takes the newest commit of the branch; an empty list makes commits[0] throw, which the
+        // catch below reports.
         string remoteVersion = (commits[0]).ShortId;
 
         // If the versions match we can exit

@@ -42,7 +42,7 @@ namespace StarGit.Tests
             Git("-c", "user.name=Test", "-c", "user.email=test@example.com", "commit", "-q", "-m", message);
         }
 
-        void Git(params string[] args)
+        public void Git(params string[] args)
         {
             var start = new ProcessStartInfo("git") { WorkingDirectory = Repository };
             foreach (var a in args) start.ArgumentList.Add(a);
@@ -97,6 +97,41 @@ namespace StarGit.Tests
             Assert.Contains("Downloading commit ID: ", gitlab.Download(output));
             Assert.Equal("second scheme\n", File.ReadAllText(Path.Combine(output, "a.txt")));
             Assert.NotEqual(first, File.ReadAllText(Path.Combine(output, "commit_id.txt")));
+        }
+
+        [Fact]
+        public void Branch_RecordsThatBranchsNewestCommit_ThenFetchesItsNextCommit()
+        {
+            var output = gitlab.NewOutput();
+            string DownloadField() => gitlab.StarGit("dotnet", "StarGit.dll", "url=" + gitlab.Url, "token=secret", "project=schemes", "branch=field", "output=" + output);
+            void CommitOnField(string text)
+            {
+                gitlab.Git("checkout", "-q", "-B", "field");
+                File.WriteAllText(Path.Combine(gitlab.Repository, "field.txt"), text);
+                gitlab.Commit(text);
+                gitlab.Git("checkout", "-q", "master");
+            }
+
+            CommitOnField("field 1");
+            Assert.Contains("Done!", DownloadField());
+            Assert.Equal("field 1", File.ReadAllText(Path.Combine(output, "field.txt")));
+
+            CommitOnField("field 2");
+            Assert.Contains("Downloading commit ID: ", DownloadField());
+            Assert.Equal("field 2", File.ReadAllText(Path.Combine(output, "field.txt")));
+        }
+
+        [Fact]
+        public void TreeOfMoreThanOnePage_EveryFileDownloaded()
+        {
+            var many = Path.Combine(gitlab.Repository, "many");
+            Directory.CreateDirectory(many);
+            for (int i = 0; i < 24; i++) File.WriteAllText(Path.Combine(many, i + ".txt"), i.ToString());
+            gitlab.Commit("many");
+            var output = gitlab.NewOutput();
+
+            Assert.Contains("Done!", gitlab.Download(output));
+            Assert.All(Enumerable.Range(0, 24), i => Assert.Equal(i.ToString(), File.ReadAllText(Path.Combine(output, "many", i + ".txt"))));
         }
 
         [Fact]

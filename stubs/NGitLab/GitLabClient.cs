@@ -39,9 +39,10 @@ namespace NGitLab
 
     public interface IRepositoryClient
     {
-        /// <summary>The commits of the default branch, newest first, fetched page by page.</summary>
-        IEnumerable<Commit> Commits { get; }
+        /// <summary>The commits of the branch or tag refName, newest first, fetched page by page.</summary>
+        IEnumerable<Commit> GetCommits(string refName);
 
+        /// <summary>The tree's entries from page on, perPage to a request, fetched page by page.</summary>
         IEnumerable<TreeOrBlob> GetTree(string @ref, string path, bool recursive, int perPage, int page);
 
         FilesClient Files { get; }
@@ -61,22 +62,22 @@ namespace NGitLab
 
         public FilesClient Files { get; }
 
-        public IEnumerable<Commit> Commits
-        {
-            get
-            {
-                for (string page = "1"; !string.IsNullOrEmpty(page);)
-                {
-                    var answer = api.Get<Commit[]>(repository + "commits?per_page=100&page=" + page);
-                    foreach (var commit in answer.Value) yield return commit;
-                    page = answer.NextPage;
-                }
-            }
-        }
+        public IEnumerable<Commit> GetCommits(string refName) =>
+            Pages<Commit>("commits?ref_name=" + Uri.EscapeDataString(refName) + "&per_page=100", "1");
 
         public IEnumerable<TreeOrBlob> GetTree(string @ref, string path, bool recursive, int perPage, int page) =>
-            api.Get<TreeOrBlob[]>(repository + "tree?ref=" + Uri.EscapeDataString(@ref) + "&path=" + Uri.EscapeDataString(path) +
-                "&recursive=" + recursive.ToString().ToLowerInvariant() + "&per_page=" + perPage + "&page=" + page).Value;
+            Pages<TreeOrBlob>("tree?ref=" + Uri.EscapeDataString(@ref) + "&path=" + Uri.EscapeDataString(path) +
+                "&recursive=" + recursive.ToString().ToLowerInvariant() + "&per_page=" + perPage, page.ToString());
+
+        IEnumerable<T> Pages<T>(string query, string page)
+        {
+            while (!string.IsNullOrEmpty(page))
+            {
+                var answer = api.Get<T[]>(repository + query + "&page=" + page);
+                foreach (var item in answer.Value) yield return item;
+                page = answer.NextPage;
+            }
+        }
     }
 
     public class FilesClient
