@@ -554,9 +554,10 @@ exitz:
 
 exitLoop:
 
-        ' Example: rate 10 gives 50000 Hz, and with 1024 bins FFT_binvalue is 48.83 Hz.
+        ' Example: rate 10 gives 50000 Hz, and with 1024 bins FFT_binvalue is 48.83 Hz. The bins
+        ' of an I & Q FFT span the whole sample rate, twice FFT_maxfreq.
         FFT_maxfreq = CType(500000 / rate, Double)                'Load maximum frequency
-        FFT_binvalue = FFT_maxfreq / REX.Length                  'Load the value of an integer bin
+        FFT_binvalue = FFT_maxfreq * DSOchan / REX.Length        'Load the value of an integer bin
         XLbl.Text = "0            kHz            " + CType((FFT_maxfreq / 1000), String)
 
         ' Example: DSOsamp 4096 with DSOchan 2 gives 16 - 2 = 14.

@@ -318,6 +318,8 @@ Module UDISERVER
         Else
             MF.SVR_Disconnect.Text = "Waiting SITE Connection"
             MF.SVR_Disconnect.BackColor = Color.PaleGreen
+            ' The status refresh that the site's arrival turned on (test_MODE) ends with it.
+            MF.SFRefreshTimer.Enabled = False : MF.SFButton.BackColor = Color.LightGreen
         End If
         Dim time_now As Integer = toEpoch(DateTime.Now, "now")
         ' A time of 0 leaves the previous schedule text in place.

@@ -39,10 +39,14 @@ Public Class DiagnosticTests
         Diagnostic.Show()
         Diagnostic.DSO.PerformClick()
         Assert.Equal(512, CType(Member("REX"), Double()).Length)
-        Diagnostic.FFTButton.PerformClick()
-        Dim binHz As Double = Reading("BinResl")
-        Assert.InRange(Reading("DopShift") - Tone()(0), -2 * binHz, 2 * binHz)
-        Assert.InRange(Reading("Velocity") - Tone()(1), -2 * binHz * 0.4282, 2 * binHz * 0.4282)
+        For Each fft As String In {"FFT I", "FFT I & Q"}
+            Diagnostic.FFTBox.Text = fft
+            Diagnostic.FFTButton.PerformClick()
+            Dim binHz As Double = Reading("BinResl")
+            Assert.InRange(Reading("DopShift") - Tone()(0), -2 * binHz, 2 * binHz)
+            Assert.InRange(Reading("Velocity") - Tone()(1), -2 * binHz * 0.4282, 2 * binHz * 0.4282)
+        Next
+        Diagnostic.FFTBox.Text = "FFT I"
         Diagnostic.DIAGreturn.PerformClick()
     End Sub
 

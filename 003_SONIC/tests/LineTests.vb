@@ -76,14 +76,15 @@ Public Class DebugServerTests
         While Not UDISERVER.Site_in_Debug And Date.Now < until
             Dialogs.Pump(100)
         End While
-        Main.SFRefreshTimer.Enabled = False
         Assert.True(UDISERVER.Site_in_Debug)
+        Assert.True(Main.SFRefreshTimer.Enabled)
         Assert.Equal("Disconnect SITE", Main.SVR_Disconnect.Text)
         Assert.Equal(0, SUBR.get_INFO())
         Assert.Equal(12345UI, SUBR.byteto32(COMIO.RBUF, 48))
         UDISERVER.SITE_Disconnect()
         Dialogs.Pump(500)
         Assert.False(UDISERVER.Site_in_Debug)
+        Assert.False(Main.SFRefreshTimer.Enabled)
     End Sub
 
     <Fact>
