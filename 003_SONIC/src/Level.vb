@@ -50,7 +50,7 @@ Public Class Level
             ' The axis with the larger tilt sets tone and direction; on a tie X wins.
             If Math.Abs(nX) < Math.Abs(nY) Then
                 Spacing = nY
-                If nX < 0 Then
+                If nY < 0 Then
                     Pulses = 250
                     Direction = " - FRONT UP"
                 Else
@@ -76,7 +76,6 @@ Public Class Level
     End Sub
     
     Private Sub RetBut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RetBut.Click
-        Me.Dispose()
         Me.Close()
     End Sub
     

@@ -239,6 +239,8 @@ Public Class MF
         SETTINGSToolStripMenuItem.BackColor = Color.LightPink
         go_SUB("GO")
         Settings.ShowDialog()
+        ' Disposed once closed, so each opening starts fresh: Load builds the table again.
+        Settings.Dispose()
         go_SUB("RET")
         SETTINGSToolStripMenuItem.BackColor = Color.AliceBlue
     End Sub

@@ -131,7 +131,6 @@ Public Class Settings
         End If
     End Sub
     Private Sub ExitSettings_Click(sender As Object, e As EventArgs) Handles ExitSettings.Click
-        Me.Dispose()
         Me.Close()
     End Sub
 

@@ -114,11 +114,41 @@ Public Class DeviceJobTests2
     End Sub
 
     <Fact>
-    Public Sub LevelAdjust_ShowsTheTilt()
+    Public Sub LevelAdjust_ShowsTheTilt_ReturnLeavesSonicUsable()
+        Main.DIAGNOSITICSToolStripMenuItem.Enabled = True
+        Dialogs.Work(GetType(SONIC.Level), Sub(f)
+                                               Level.SoundBT.PerformClick()
+                                               Dialogs.Pump(800)
+                                               Level.RetBut.PerformClick()
+                                           End Sub, Sub() Main.LEVELADJUSTToolStripMenuItem.PerformClick())
+        Assert.True(Main.Enabled)
+        Assert.Equal("X-Axis 4  Y-Axis -2 - LEFT DOWN", Main.LBBot.Text)
+    End Sub
+End Class
+
+''' <summary>A QSD stand-in whose Y tilt outweighs its X tilt.</summary>
+Public Class TiltedLine
+    Inherits QsdLine
+    Public Sub New()
+        MyBase.New("--line rs485", "{""TiltX"":3,""TiltY"":-9}")
+    End Sub
+End Class
+
+<Collection("QSD")>
+Public Class TiltTests
+    Implements IClassFixture(Of TiltedLine)
+    ReadOnly Main As MF = QsdLine.Main
+
+    Public Sub New(ByVal line As TiltedLine)
+        line.Connect()
+    End Sub
+
+    <Fact>
+    Public Sub LevelAdjust_TheYAxisSetsFrontUpOrDown()
         Level.Show()
         Level.SoundBT.PerformClick()
         Dialogs.Pump(800)
         Level.RetBut.PerformClick()
-        Assert.Equal("X-Axis 4  Y-Axis -2 - LEFT DOWN", Main.LBBot.Text)
+        Assert.Equal("X-Axis 3  Y-Axis -9 - FRONT UP", Main.LBBot.Text)
     End Sub
 End Class

@@ -17,9 +17,11 @@ Public Class QsdLine
         Me.New("--line rs485")
     End Sub
 
-    Protected Sub New(ByVal options As String)
+    ''' <param name="state">The stand-in's state to start from, as JSON; its defaults if none.</param>
+    Protected Sub New(ByVal options As String, Optional ByVal state As String = Nothing)
         Folder = Path.Combine(Path.GetTempPath(), "sonic-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Directory.CreateDirectory(Folder)
+        If state IsNot Nothing Then File.WriteAllText(Folder & "/state.json", state)
         If options.StartsWith("--site") Then
             qsd = Start("dotnet", Root & "/stubs/qsd/bin/Debug/net10.0/qsd.dll --state " & Folder & "/state.json " & options)
             Port = ""
@@ -107,7 +109,8 @@ Public Class QsdLine
     Public Sub Dispose() Implements IDisposable.Dispose
         COMIO.com_CLOSE()
         qsd.Kill()
-        If socat IsNot Nothing Then socat.Kill()
+        ' A killed socat leaves its link, which a later scan would try.
+        If socat IsNot Nothing Then socat.Kill() : File.Delete(Port)
     End Sub
 End Class
 

@@ -19,18 +19,38 @@ Public Class SettingsTests
         Return controls(controls.FindIndex(Function(c) c.Text = label) + 1)
     End Function
 
+    ''' <summary>
+    ''' Configure QSD from its menu: closed with its [x], then an edit updated and Return, then a
+    ''' new read. Each opening shows one table, and SONIC is usable after Return.
+    ''' </summary>
     <Fact>
-    Public Sub Settings_ReadEditUpdate_ThenANewReadShowsIt()
-        Settings.Show()
-        Field("Low Battery (V)").Text = "11.5"
-        Dialogs.Answer(Sub() Settings.WriteCDT.PerformClick(), "OK")
-        Assert.Equal("SETTINGS UPDATE - Completed", Main.LBBot.Text)
-        Settings.Close()
-
-        Settings.Show()
-        Assert.Equal("11.5", Field("Low Battery (V)").Text)
+    Public Sub ConfigureQsd_ReadEditUpdate_ThenANewReadShowsIt()
+        Main.ConigureSONFLOToolStripMenuItem.Enabled = True
+        Dim tables As New List(Of Integer)
+        Dim said, shown As String
+        Dim opening = Sub(work As Action)
+                          Dialogs.Work(GetType(SONIC.Settings), Sub(f)
+                                                                    tables.Add(Settings.PNL1.Controls.Cast(Of Control).Count(Function(c) c.Text = "U.Offset (mm)"))
+                                                                    work()
+                                                                End Sub, Sub() Main.ConigureSONFLOToolStripMenuItem.PerformClick())
+                      End Sub
+        opening(Sub() Settings.Close())
+        opening(Sub()
+                    Field("Low Battery (V)").Text = "11.5"
+                    Dialogs.Answer(Sub() Settings.WriteCDT.PerformClick(), "OK")
+                    said = Main.LBBot.Text
+                    Settings.ExitSettings.PerformClick()
+                End Sub)
+        Assert.True(Main.Enabled)
+        opening(Sub()
+                    shown = Field("Low Battery (V)").Text
+                    Settings.ExitSettings.PerformClick()
+                End Sub)
+        Assert.Equal("SETTINGS UPDATE - Completed", said)
+        Assert.Equal({1, 1, 1}, tables)
+        Assert.Equal("11.5", shown)
+        Assert.True(Settings.get_CDT())
         Assert.Equal(1150, SUBR.byteto16(Settings.CDT, 66))
-        Settings.Close()
     End Sub
 
     <Fact>
