@@ -17,7 +17,8 @@ Module GRAPH
     ''' mode "TEXT" lists them in MF.LOGS, ".CSV" writes them to CsvFile (asked for beside the .sfd
     ''' when empty), "GRAPH" and "TIME" draw them on MF.PB1 while the GC window is open. With no
     ''' MyFile one is asked for in MF.SFDPath. A count above 0 keeps only the records of that many
-    ''' last bytes.
+    ''' last bytes. TEXT and the graph stop the status refresh, which would hide the listing and
+    ''' move GRAPH.CBUF; TEXT leaves it stopped until the next menu job returns.
     ''' </summary>
     Public Sub file_DISPLAY(ByVal mode As String, ByVal MyFile As String, ByVal CsvFile As String, ByVal count As UInt32)
         Dim buf() As Byte
@@ -42,6 +43,7 @@ Module GRAPH
 
         Select Case mode
             Case "TEXT"
+                MF.go_SUB("GOVIS")
                 TB.Append("Date      Time      ")
                 For i = 1 To LABEL.Length - 1
                     TB.Append(LABEL(i).PadLeft(15))
@@ -108,7 +110,8 @@ Module GRAPH
     ''' <summary>
     ''' Draws screens on MF.PB1 while GC is open. A screen starts at CBUF, which GC's buttons move,
     ''' and takes Xwd columns of Xdv records; drawing leaves CBUF after its last record, so any
-    ''' move, scale or trace change draws again. TIME names the axis by time, GRAPH by record.
+    ''' move or scale draws again, and a trace change draws the shown screen again from HBUF. TIME
+    ''' names the axis by time, GRAPH by record.
     ''' </summary>
     Private Sub graph_SHOW(ByVal buf() As Byte, ByVal timeAxis As Boolean)
         Dim drawn As Long = -1
@@ -118,12 +121,14 @@ Module GRAPH
         Dim traces As Integer = -1
         CBUF = HEAD
         TCUR = TOFL
+        MF.go_SUB("GOVIS")
         MF.SFStatusGRP.Visible = True
         MF.PB1.Visible = True
         MF.PB1.BringToFront()
         GC.Show()
         While GC.Visible
             If CBUF <> drawn Or Red * 1000 + Blu <> traces Then
+                If CBUF = drawn Then CBUF = HBUF : TCUR = TOHL
                 traces = Red * 1000 + Blu
                 graph_DRAW(buf, seli, timeAxis)
                 drawn = CBUF
@@ -132,6 +137,7 @@ Module GRAPH
             Threading.Thread.Sleep(20)
         End While
         MF.PB1.Visible = False
+        MF.go_SUB("RET")
     End Sub
 
     Private Sub graph_DRAW(ByVal buf() As Byte, ByVal seli As Integer, ByVal timeAxis As Boolean)

@@ -39,6 +39,35 @@ Public Class DisplayTests
         Assert.Equal(Logged().Select(Function(l) l.Substring(0, l.IndexOf(","))), lines.Skip(2).Select(Function(l) l.Substring(0, 18)))
     End Sub
 
+    ''' <summary>
+    ''' With the status refresh on (the pink QSD button): TEXT's listing stays, and a trace change in
+    ''' GC draws the shown screen again.
+    ''' </summary>
+    <Fact>
+    Public Sub RefreshOn_TextStays_AndATraceChangeRedrawsTheShownScreen()
+        Main.test_MODE()
+        GRAPH.file_DISPLAY("TEXT", sfd, "", 0)
+        Dim listing As String = Main.LOGS.Text
+        Dialogs.Pump(500)
+        Assert.True(Main.LOGS.Visible)
+        Assert.Equal(listing, Main.LOGS.Text)
+
+        Dim ticks As Integer = 0
+        Dim t As New Timer With {.Interval = 200}
+        AddHandler t.Tick, Sub()
+                               If Not GC.Visible Then Return
+                               ticks += 1
+                               If ticks = 1 Then GC.CBRed.SelectedIndex = (GRAPH.Red + 1) Mod GC.CBRed.Items.Count
+                               If ticks = 3 Then t.Stop() : GC.ExitB.PerformClick()
+                           End Sub
+        t.Start()
+        GRAPH.file_DISPLAY("GRAPH", sfd, "", 0)
+        Assert.Equal(CUInt(GRAPH.HEAD), GRAPH.HBUF)
+        ' Refresh off again, as a second press of the QSD button leaves it.
+        Main.SFRefreshTimer.Enabled = True
+        Main.test_MODE()
+    End Sub
+
     <Fact>
     Public Sub Csv_WritesTheRows_AndACountKeepsTheLastBytesOnly()
         Dim csv As String = qsd.Folder & "/all.csv"

@@ -218,7 +218,7 @@ class Device
             if (label == "atime") value = t;
             else
             {
-                var key = new[] { "temp", "batt", "flow", "vel", "depth", "level", "stage", "cond", "rssi" }.FirstOrDefault(label.Contains);
+                var key = new[] { "temp", "batt", "flow", "level", "stage", "vel", "depth", "cond", "rssi" }.FirstOrDefault(label.Contains);
                 value = key switch
                 {
                     null => 100 * i + 10 * Math.Sin(t / 60.0 + i),
