@@ -110,8 +110,9 @@ Module GRAPH
     ''' <summary>
     ''' Draws screens on MF.PB1 while GC is open. A screen starts at CBUF, which GC's buttons move,
     ''' and takes Xwd columns of Xdv records; drawing leaves CBUF after its last record, so any
-    ''' move or scale draws again, and a trace change draws the shown screen again from HBUF. TIME
-    ''' names the axis by time, GRAPH by record.
+    ''' move or scale draws again, > draws on from there (the last screen again at the end), and a
+    ''' trace change draws the shown screen again from HBUF. TIME names the axis by time, GRAPH by
+    ''' record.
     ''' </summary>
     Private Sub graph_SHOW(ByVal buf() As Byte, ByVal timeAxis As Boolean)
         Dim drawn As Long = -1
@@ -126,6 +127,7 @@ Module GRAPH
         MF.PB1.Visible = True
         MF.PB1.BringToFront()
         GC.Show()
+        AddHandler GC.ForwardB.Click, Sub() drawn = -1
         While GC.Visible
             If CBUF <> drawn Or Red * 1000 + Blu <> traces Then
                 If CBUF = drawn Then CBUF = HBUF : TCUR = TOHL

@@ -40,8 +40,8 @@ Public Class DisplayTests
     End Sub
 
     ''' <summary>
-    ''' With the status refresh on (the pink QSD button): TEXT's listing stays, and a trace change in
-    ''' GC draws the shown screen again.
+    ''' With the status refresh on (the pink QSD button): TEXT's listing stays, and on a file of more
+    ''' than one screen a trace change in GC draws the shown screen again and > the next one.
     ''' </summary>
     <Fact>
     Public Sub RefreshOn_TextStays_AndATraceChangeRedrawsTheShownScreen()
@@ -52,17 +52,24 @@ Public Class DisplayTests
         Assert.True(Main.LOGS.Visible)
         Assert.Equal(listing, Main.LOGS.Text)
 
+        Dim b() As Byte = File.ReadAllBytes(sfd)
+        Dim head As Integer = 128 + SUBR.byteto16(b, SUBR.C_LGSZ)
+        Dim big As String = qsd.Folder & "/big.sfd"
+        File.WriteAllBytes(big, b.Take(head).Concat(Enumerable.Repeat(b.Skip(head).Take(14), 1500).SelectMany(Function(r) r)).ToArray())
         Dim ticks As Integer = 0
+        Dim shown As UInt32
         Dim t As New Timer With {.Interval = 200}
         AddHandler t.Tick, Sub()
                                If Not GC.Visible Then Return
                                ticks += 1
                                If ticks = 1 Then GC.CBRed.SelectedIndex = (GRAPH.Red + 1) Mod GC.CBRed.Items.Count
+                               If ticks = 2 Then shown = GRAPH.HBUF : GC.ForwardB.PerformClick()
                                If ticks = 3 Then t.Stop() : GC.ExitB.PerformClick()
                            End Sub
         t.Start()
-        GRAPH.file_DISPLAY("GRAPH", sfd, "", 0)
-        Assert.Equal(CUInt(GRAPH.HEAD), GRAPH.HBUF)
+        GRAPH.file_DISPLAY("GRAPH", big, "", 0)
+        Assert.Equal(CUInt(head), shown)
+        Assert.Equal(CUInt(head + GRAPH.Xwd * 14), GRAPH.HBUF)
         ' Refresh off again, as a second press of the QSD button leaves it.
         Main.SFRefreshTimer.Enabled = True
         Main.test_MODE()
