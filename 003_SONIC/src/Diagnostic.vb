@@ -288,9 +288,13 @@ Partial Public Class Diagnostic
     End Sub
 
     ''' <summary>
-    ''' Runs the view last chosen: 1 the DSO waveform, 2 the FFT, 3 the PWD statistics.
+    ''' Runs the view last chosen: 1 the DSO waveform, 2 the FFT, 3 the PWD statistics. A control
+    ''' that the run itself changes (FFT_process setting FFT I) starts no second run inside it.
     ''' </summary>
     Private Sub diag_RUN()
+        Static running As Boolean
+        If running Then Return
+        running = True
         Select Case screen
             Case 1
                 If DSO_sample() Then DSO_display()
@@ -299,6 +303,7 @@ Partial Public Class Diagnostic
             Case 3
                 PWD_process()
         End Select
+        running = False
     End Sub
 
     Private Sub DSO_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DSO.Click

@@ -50,6 +50,27 @@ Public Class DiagnosticTests
         Diagnostic.DIAGreturn.PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' With channel 2 off, FFT I &amp; Q falls back to FFT I, whether FFT is pressed or FFT I &amp; Q is
+    ''' chosen in the list, and one FFT I spectrum is drawn each time.
+    ''' </summary>
+    <Fact>
+    Public Sub FftIAndQ_WithChannel2Off_FallsBackToFftI()
+        Diagnostic.Show()
+        Diagnostic.DSO.PerformClick()
+        Diagnostic.Chan2on.Checked = False
+        Diagnostic.FFTBox.Text = "FFT I & Q"
+        Diagnostic.FFTButton.PerformClick()
+        Assert.Equal("FFT I", Diagnostic.FFTBox.Text)
+        Assert.InRange(Reading("Velocity") - Tone()(1), -2 * Reading("BinResl") * 0.4282, 2 * Reading("BinResl") * 0.4282)
+        Dim shown As Image = Diagnostic.PB1.Image
+        Diagnostic.FFTBox.Text = "FFT I & Q"
+        Assert.Equal("FFT I", Diagnostic.FFTBox.Text)
+        Assert.NotSame(shown, Diagnostic.PB1.Image)
+        Diagnostic.Chan2on.Checked = True
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
     <Fact>
     Public Sub FftWindow_MoveAverage_PostFilter()
         Diagnostic.Show()
