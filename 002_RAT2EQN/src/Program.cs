@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -17,6 +18,8 @@ namespace RAT2EQN
 
         static void Main(string[] args)
         {
+            // Settings and .ED files write decimals with a point, whatever the machine's culture.
+            CultureInfo.CurrentCulture = CultureInfo.InvariantCulture;
             showHeader();
             if (args.Length == 0)
             {
@@ -24,9 +27,9 @@ namespace RAT2EQN
                 System.Threading.Thread.Sleep(5000); //pause for 5 seconds then exit
                 return;
             }
-            // IsMatch is unanchored, so any single argument with at least one character takes this
-            // path, including a lone key=value setting.
-            if ((args.Length == 1)&&(Regex.IsMatch(args[0], ".{1,20}")))
+            // A single argument without '=' is a site name; a lone key=value setting goes on to the
+            // settings below.
+            if ((args.Length == 1)&&(Regex.IsMatch(args[0], "^[^=]+$")))
             {
                 runV4(args[0]);  //assumes args[0] is the Site Name and ED file name
                 Console.WriteLine("Generation complete:");
@@ -49,11 +52,13 @@ namespace RAT2EQN
 
                 foreach (string arg in args)
                 {
-                    // An argument without '=' leaves subArgs[1] out of range and throws. A value
-                    // containing '=' is cut at the second '='. Unknown keys are ignored.
+                    // An argument without '=' is skipped, and the comma after a setting, as in the
+                    // example above, is dropped. A value containing '=' is cut at the second '='.
+                    // Unknown keys are ignored.
                     var subArgs = arg.Split('=');
+                    if (subArgs.Length < 2) continue;
                     var key = subArgs[0].Trim().ToUpper();
-                    var value = subArgs[1].Trim();
+                    var value = subArgs[1].Trim().TrimEnd(',');
                     switch (key)
                     {
                         case "SOURCE":
@@ -116,9 +121,8 @@ namespace RAT2EQN
         {
             var pairs = new List<Pair>();
 
-            // Splitting on '\r' alone still handles CRLF files, because the '\n' left at the start
-            // of each following piece is removed by the Trim in cleanLineText.
-            var lines = File.ReadAllText(file).Split('\r');
+            // CR LF, LF and CR line ends all split into lines.
+            var lines = File.ReadAllLines(file);
             // A data line is exactly two signed decimals separated by one whitespace character,
             // e.g. "-0.25 12.5". It only matches after cleanLineText has turned tabs and runs of
             // spaces into a single space.
@@ -243,20 +247,19 @@ namespace RAT2EQN
             }
             FileInfo f = null;
             string fname = null;
-            // The default names come from the raw source, not the resolved file. For a relative
-            // source, FileInfo resolves against the current directory, not the executable folder
-            // used by resolveFile. For example, "T1.ED" gives "T1.tab" and "T1.txt".
+            // The default names come from the resolved file, so the outputs go beside the source. For
+            // example, "T1.ED" gives "T1.tab" and "T1.txt" in the executable folder.
             if (string.IsNullOrEmpty(tabFile))   //make V4 file name from source file
             
             {
-                f = new FileInfo(source);
+                f = new FileInfo(file);
                 fname=f.Name;
                 fname = fname.Substring(0, fname.Length - f.Extension.Length) + ".tab";
                 tabFile = f.DirectoryName + Path.DirectorySeparatorChar + fname;
            }
             if (string.IsNullOrEmpty(resultsFile))  //make V4 file name from source file
             {
-                f = new FileInfo(source);
+                f = new FileInfo(file);
                 fname = f.Name ;
                 fname = fname.Substring(0,fname.Length-f.Extension.Length) + ".txt";
                 resultsFile = f.DirectoryName + Path.DirectorySeparatorChar + fname;
@@ -284,14 +287,14 @@ namespace RAT2EQN
             if (string.IsNullOrEmpty(tabFile))   //make V4 file name from source file
 
             {
-                f = new FileInfo(source);
+                f = new FileInfo(file);
                 fname = f.Name;
                 fname = fname.Substring(0, fname.Length - f.Extension.Length) + ".tab";
                 tabFile = f.DirectoryName + Path.DirectorySeparatorChar + fname;
             }
             if (string.IsNullOrEmpty(resultsFile))  //make V4 file name from source file
             {
-                f = new FileInfo(source);
+                f = new FileInfo(file);
                 fname = f.Name;
                 fname = fname.Substring(0, fname.Length - f.Extension.Length) + ".txt";
                 resultsFile = f.DirectoryName + Path.DirectorySeparatorChar + fname;

@@ -6,6 +6,7 @@ using System.IO;
 using MathNet.Numerics;
 using RAT2EQN.Models;
 using System.Text.RegularExpressions;
+using System.Globalization;
 using MathNet.Numerics.LinearRegression;
 
 namespace RAT2EQN
@@ -76,7 +77,7 @@ namespace RAT2EQN
 				{
 					// The number of decimal places in the resolution's text sets the output
 					// format. E.g. 0.01 gives "#0.00", and 1 or more gives whole numbers.
-					string flowResString = FlowResolution.ToString();
+					string flowResString = FlowResolution.ToString(CultureInfo.InvariantCulture);
 					int dotIndex = flowResString.IndexOf(".");
 					int decimalPlaces = flowResString.Length - dotIndex - 1;
 					if (decimalPlaces <= 0)
@@ -108,12 +109,16 @@ namespace RAT2EQN
 				if (StageResolution < 1.0)
 				{
 					// Derived the same way as the flow format, e.g. 0.001 gives "#0.000".
-					string stageResString = StageResolution.ToString();
+					string stageResString = StageResolution.ToString(CultureInfo.InvariantCulture);
 					int dotIndex = stageResString.IndexOf(".");
 					int decimalPlaces = stageResString.Length - dotIndex - 1;
 					if (decimalPlaces <= 0)
 						_stageFormat = "#0";
 					else _stageFormat = "#0." + new string('0', decimalPlaces);
+				}
+				else
+				{
+					_stageFormat = "#0";
 				}
 			}
 		}
@@ -540,7 +545,7 @@ namespace RAT2EQN
 			Quadratic current = null;
 			// Stage is truncated to a whole number of resolution steps, because the recorder works
 			// in counts. E.g. stage 1.2345 with resolution 0.001 gives 1234.
-			var actualStage = (long)Math.Truncate(stage / StageResolution);
+			var actualStage = (long)Math.Truncate(Math.Round(stage / StageResolution, 6));
 			if (actualStage == 1710)
 			{
 				Console.WriteLine();
@@ -756,7 +761,7 @@ namespace RAT2EQN
 			w.WriteLine();
 			w.WriteLine("rat2eqn_ver = 21");
 			w.WriteLine("flow_multiplier = " + Rating.FlowMultiplier.ToString(_flowFormat));
-			w.WriteLine("rat2eqn_stage_off = " + stageOffset.ToString(_flowFormat));
+			w.WriteLine("rat2eqn_stage_off = " + stageOffset.ToString(_stageFormat));
 			w.WriteLine();
 
 			if (fullOutput)
@@ -778,11 +783,11 @@ namespace RAT2EQN
 				{
 					if (item.Extrapolated)
 					{
-						w.WriteLine("; Start=" + item.Start.ToString(_flowFormat) + ", End=" + item.End.ToString(_flowFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000") + "\t(Extrapolated)");
+						w.WriteLine("; Start=" + item.Start.ToString(_stageFormat) + ", End=" + item.End.ToString(_stageFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000") + "\t(Extrapolated)");
 					}
 					else
 					{
-						w.WriteLine("; Start=" + item.Start.ToString(_flowFormat) + ", End=" + item.End.ToString(_flowFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000"));
+						w.WriteLine("; Start=" + item.Start.ToString(_stageFormat) + ", End=" + item.End.ToString(_stageFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000"));
 					}
 				}
 				if (offsetQuads != null && offsetQuads.Count > 0)
@@ -792,11 +797,11 @@ namespace RAT2EQN
 					{
 						if (item.Extrapolated)
 						{
-							w.WriteLine("; Start=" + item.Start.ToString(_flowFormat) + ", End=" + item.End.ToString(_flowFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000") + "\t(Extrapolated)");
+							w.WriteLine("; Start=" + item.Start.ToString(_stageFormat) + ", End=" + item.End.ToString(_stageFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000") + "\t(Extrapolated)");
 						}
 						else
 						{
-							w.WriteLine("; Start=" + item.Start.ToString(_flowFormat) + ", End=" + item.End.ToString(_flowFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000"));
+							w.WriteLine("; Start=" + item.Start.ToString(_stageFormat) + ", End=" + item.End.ToString(_stageFormat) + ", Q=" + item.LeadingCoefficient.ToString("#0.00000") + " * Stage^2 + " + item.LinearCoefficient.ToString("#0.00000") + " * Stage + " + item.ConstantCoefficient.ToString("#0.00000"));
 						}
 					}
 				}
@@ -923,12 +928,13 @@ namespace RAT2EQN
 					else writer.WriteLine("; Q=" + spline.LeadingCoefficient + " * (Stage)^2 + " + spline.LinearCoefficient + " * Stage + " + spline.ConstantCoefficient);
 					// Stage is stepped in whole counts from Start/res up to but not including
 					// End/res, so every row sits on the resolution grid. E.g. resolution 0.001
-					// over 1.0 to 1.2 gives counts 1000 to 1199.
-					var count = (int)(spline.End/StageResolution);
-					var start = (int)(spline.Start / StageResolution);
+					// over 1.0 to 1.2 gives counts 1000 to 1199. The quotients are rounded first,
+					// so 0.3 / 0.1 = 2.9999999999999996 counts as 3.
+					var count = (int)Math.Round(spline.End / StageResolution, 6);
+					var start = (int)Math.Round(spline.Start / StageResolution, 6);
 					for (var j = start; j < count; j++)
 					{
-						var stage = j * StageResolution;
+						var stage = Math.Round(j * StageResolution, 6);
 						var pairs = findPairs(Rating.SourceRatingPairs, stage, stage + StageResolution);
 						// A rated pair that lands exactly on the step is printed as an
 						// interpolated row marked '*'. A pair between steps gets its own rated

@@ -139,6 +139,30 @@ namespace RAT2EQN.Tests
             Assert.Contains("Unsupported command line", Rating.RunMain());
             Assert.Contains("Unknown MODE option", Rating.RunMain("source=x.ED", "mode=v4ex"));
         }
+
+        [Fact]
+        public void Settings_ALoneSettingCommasAndARelativeSourceFromAnotherFolder()
+        {
+            var dir = Path.GetDirectoryName(typeof(StageToFlow).Assembly.Location);
+            Rating.Write(Path.Combine(dir, "REL.ED"), Rating.Ed);
+            File.Delete(Path.Combine(dir, "REL.tab"));
+            var old = Directory.GetCurrentDirectory();
+            Directory.SetCurrentDirectory(Rating.TempDir());
+            try
+            {
+                // One setting alone: V4EX, the outputs beside the source in the executable's folder.
+                Rating.RunMain("source=REL.ED");
+                Assert.Equal(3, Rating.TabValues(Path.Combine(dir, "REL.tab")).Count % 8);
+
+                // The documented comma-separated form, and a lone comma.
+                Rating.RunMain("source=REL.ED,", "mode=NRL,", ",", "StageRes=1");
+                Assert.Equal("\t.float\t100.0", File.ReadAllLines(Path.Combine(dir, "REL.tab"))[1]);
+            }
+            finally
+            {
+                Directory.SetCurrentDirectory(old);
+            }
+        }
     }
 
     public class RuleTests
@@ -153,6 +177,23 @@ namespace RAT2EQN.Tests
 
             Assert.Equal(new[] { "Title line", "", "Second", "" }, comments.Split(Environment.NewLine));
             Assert.Equal(new[] { "1.5,20", "2.5,30", "-3,-4" }, pairs.Select(p => p.ToString()));
+            var lf = Rating.Write(Path.GetTempFileName(), File.ReadAllText(file).Replace("\r\n", "\n"));
+            Assert.Equal(pairs.Select(p => p.ToString()), Program.LoadEDFile(lf, out _).Select(p => p.ToString()));
+        }
+
+        [Fact]
+        public void FractionalStageResolution_OffsetAndReportRowsOnItsGrid()
+        {
+            var dir = Rating.TempDir();
+            var metres = new List<Pair> { new Pair(0.3, 1), new Pair(0.4, 2.5), new Pair(0.5, 4.6), new Pair(0.6, 7.2), new Pair(0.8, 14), new Pair(1.0, 22), new Pair(1.2, 32) };
+            var rating = new StageToFlow(metres, 0.1, 0.1, 1);
+
+            rating.WriteV4(dir + "/m");
+
+            Assert.Contains("rat2eqn_stage_off = 0.3", File.ReadAllLines(dir + "/m.TAB"));
+            var rows = Rating.RatedRows(dir + "/m.TXT");
+            Assert.Equal(metres.Select(p => p.Stage), rows.Select(r => r[0]));
+            Assert.Equal(0, rows[0][5]);
         }
 
         [Fact]
@@ -235,7 +276,7 @@ namespace RAT2EQN.Tests
             Assert.Equal("12345", rating.SiteId);
             Assert.Equal("m", rating.StageUnits);
             Assert.Equal(0.1, rating.Ranges[0].StartStage);
-            Assert.Equal(new[] { 0.1, 0.2, 0.3, 0.45, 0.6, 0.8 }, stageToFlow.Rating.SourceRatingPairs.Select(p => Math.Round(p.Stage, 3)));
+            Assert.Equal(new[] { 0.1, 0.2, 0.3, 0.45, 0.6, 0.8, 1.0 }, stageToFlow.Rating.SourceRatingPairs.Select(p => Math.Round(p.Stage, 3)));
             foreach (var stage in new[] { 0.2, 0.45, 0.8 })
                 Rating.Near(10.0 * Math.Pow(stage - 0.1, 1.5), stageToFlow.Interpolate(stage), 0.5);
         }

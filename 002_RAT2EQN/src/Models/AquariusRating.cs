@@ -19,7 +19,7 @@ namespace RAT2EQN.Models
             var list = new List<Pair>();
             // Samples run from StartStage up to, but not including, EndStage. Example: 0.2 to 0.5
             // takes 2 steps and gives stages 0.2 and 0.35.
-            for (var r = 0; r < Ranges.Count - 1; r++)
+            for (var r = 0; r < Ranges.Count; r++)
             {
                 var range = Ranges[r];
                 var rangeDistance = range.EndStage - range.StartStage;
