@@ -78,7 +78,9 @@ Module COMIO
                     com_PORTNAME = Com.PortName
                     Return True
                 End If
+                Com.Close()
             Catch ex As Exception
+                com_CLOSE()
             End Try
         End If
         Return False
@@ -92,18 +94,22 @@ Module COMIO
         End If
         com_TYPE = Type
         If Type = "SDI-12" Then
+            Dim baud As String = com_BAUDRATE
             Com.BaudRate = 9600
             com_BAUDRATE = 9600
             Com.Parity = IO.Ports.Parity.None
             Com.StopBits = IO.Ports.StopBits.One
-            If Com_Ping(1) = 0 Then Return True Else Return False
+            If Com_Ping(1) = 0 Then Return True
+            ' A failed probe leaves the rate as it was ("AUTO" on a scan) for the next port.
+            com_BAUDRATE = baud
+            Return False
         Else
             Return com_AUTOBAUD()
         End If
     End Function
     Public Function com_AUTOBAUD() As Boolean
         ' After a successful probe, com_BAUDRATE holds a number rather than "AUTO", so later calls
-        ' reuse that rate.
+        ' reuse that rate; a failed one leaves "AUTO", so the next port is probed at both rates.
         If com_BAUDRATE = "AUTO" And com_TYPE = "RS-485" Then
             Com.BaudRate = 9600
             com_BAUDRATE = 9600
@@ -111,6 +117,7 @@ Module COMIO
             Com.BaudRate = 115200
             com_BAUDRATE = 115200
             If Com_Ping(1) = 0 Then Return True
+            com_BAUDRATE = "AUTO"
         Else
             Com.BaudRate = com_BAUDRATE
             If Com_Ping(1) = 0 Then Return True
@@ -235,7 +242,7 @@ Module COMIO
         Return dly
     End Function
     Public Sub SD_send_FRAME(Optional ByRef brk As String = "BREAK")
-        Dim cnt As Integer
+        Dim cnt As Integer, until As Date
         ' SDWBUF is overwritten with the address and "!" added, so callers set it to the bare
         ' command before each call.
         SDWBUF = MF.SD_com_ADDR + SDWBUF + "!"
@@ -251,7 +258,10 @@ Module COMIO
             Threading.Thread.Sleep(12)
         End If
         Com.Write(SDWBUF, 0, SDWBUF.Length)
-        While Com.BytesToRead < cnt
+        ' Waits for the echo, 10 bits a byte plus 100 ms at most, as com_WRITE does, when no
+        ' sensor or adapter echoes.
+        until = Date.Now.AddMilliseconds(cnt * (10000 / Com.BaudRate) + 100)
+        While Com.BytesToRead < cnt And Date.Now < until
         End While
         Com.RtsEnable = False
     End Sub

@@ -73,11 +73,11 @@ Public Class Config
     End Sub
 
     Private Sub ComPort_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComPort.SelectedIndexChanged
-        ' Choosing a port also copies the current type and baud choices. SelectedItem is Nothing
-        ' for any combo with nothing picked yet.
+        ' Choosing a port also copies the current type and baud choices. A combo with nothing
+        ' picked yet (SelectedItem Nothing) keeps the setting it had.
         com_PORTNAME = ComPort.SelectedItem
-        com_TYPE = ComType.SelectedItem
-        com_BAUDRATE = ComBaud.SelectedItem
+        If ComType.SelectedItem IsNot Nothing Then com_TYPE = ComType.SelectedItem
+        If ComBaud.SelectedItem IsNot Nothing Then com_BAUDRATE = ComBaud.SelectedItem
     End Sub
 
     Private Sub ComType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComType.SelectedIndexChanged

@@ -12,10 +12,10 @@ Partial Public Class Diagnostic
         Dim tp As Boolean
         Dim hz, shz, pz, zm As Integer
         Dim mppz As Double
-        Dim pwr As Long
+        Dim pwr As Double
         Dim phsx, ave As Double
         Dim rr, ri As Double
-        Dim vr As Integer
+        Dim vr As Double
         Dim PSx As UShort
 
         Dim q, r As Integer
@@ -45,9 +45,9 @@ Partial Public Class Diagnostic
                 zm = 0
                 pz = 0
                 ReDim pp(REX.Length - 1)
-                ' vr is an Integer, so the threshold is rounded to a whole ratio. Example:
-                ' Overrange 8350 with PWDrssi 50 gives 1.414 * 0.5 = 0.707, which rounds to 1.
-                vr = CInt(Math.Sqrt((Overrange ^ 2) * 2) / 8350 * CType(PWDrssi.Text, Double) / 100)             'RSSI voltage ratio
+                ' vr keeps its fraction. Example: Overrange 8350 with PWDrssi 50 gives 1.414 * 0.5
+                ' = 0.707.
+                vr = Math.Sqrt((Overrange ^ 2) * 2) / 8350 * CType(PWDrssi.Text, Double) / 100             'RSSI voltage ratio
 
                 ' Example: DSOrate 10 gives 1000000 / 20 = 50000 Hz.
                 hz = CInt(1000000 / (DSOrate * 2))                              'Calculate HZ associated with sampling period
@@ -106,7 +106,7 @@ Partial Public Class Diagnostic
                             Continue For
                     End Select
 
-                    ' pwr is Long, so each addition is rounded to a whole number.
+                    ' pwr is a Double, so each ratio adds in full.
                     pwr = pwr + ri                                                  'calculate 1266 power
 
                     ' Atan only returns -PI/2 to PI/2 and loses the quadrant, which is why q and r
@@ -198,7 +198,7 @@ exitz:
                 phsx = phsx / (t + CType(0.001, Double))                                    'Phase Shift
                 ave = ave / (t + CType(0.001, Double))                                      'Average Velocity
 
-                XLbl.Text = "0            kHz            " + CType(hz, String)
+                XLbl.Text = "0            kHz            " + CType(hz / 1000, String)
                 FFT_maxfreq = 1
                 FFT_binvalue = mppz
                 FFT_resultbin = 1
@@ -338,35 +338,35 @@ exitz:
             Case "FFT TRACE"
                 kpath = MF.SFDPath & "\FFT_TRACE.TXT"                       'Trace data through engine
                 ' The file is opened for appending, so traces build up across runs.
-                Dim t_file As New System.IO.StreamWriter(kpath, True)       'Open trace file to append data
-                Dim rtx, itx As Integer
+                Using t_file As New System.IO.StreamWriter(kpath, True)       'Open trace file to append data; closed even when a value fails
+                    Dim rtx, itx As Integer
 
-                t_file.WriteLine(s)
-                For xi = 0 To a.Length - 1
-                    Select Case True
-                        ' "" writes both arrays in hex, DEC writes the second array in decimal,
-                        ' and UINT64 writes only the first array as 16 hex digits. Any other typ
-                        ' writes only the heading. Negative Integers print as two's complement
-                        ' hex.
-                        Case typ = ""
-                            rtx = a(xi)
-                            itx = b(xi)
+                    t_file.WriteLine(s)
+                    For xi = 0 To a.Length - 1
+                        Select Case True
+                            ' "" writes both arrays in hex, DEC writes the second array in decimal,
+                            ' and UINT64 writes only the first array as 16 hex digits. Any other typ
+                            ' writes only the heading. Negative Integers print as two's complement
+                            ' hex.
+                            Case typ = ""
+                                rtx = a(xi)
+                                itx = b(xi)
 
-                            t_file.WriteLine(xi.ToString("X4") & "  " & rtx.ToString("X8") & " " & itx.ToString("X8"))
-                        Case typ = "DEC"
-                            rtx = a(xi)
-                            itx = b(xi)
+                                t_file.WriteLine(xi.ToString("X4") & "  " & rtx.ToString("X8") & " " & itx.ToString("X8"))
+                            Case typ = "DEC"
+                                rtx = a(xi)
+                                itx = b(xi)
 
-                            t_file.WriteLine(xi.ToString("X4") & "  " & rtx.ToString("X8") & " " & itx.ToString())
-                        Case typ = "UINT64"
-                            Dim utx As UInt64
-                            utx = a(xi)
-                            t_file.WriteLine(xi.ToString("X4") & "  " & utx.ToString("X16"))
-                    End Select
+                                t_file.WriteLine(xi.ToString("X4") & "  " & rtx.ToString("X8") & " " & itx.ToString())
+                            Case typ = "UINT64"
+                                Dim utx As UInt64
+                                utx = a(xi)
+                                t_file.WriteLine(xi.ToString("X4") & "  " & utx.ToString("X16"))
+                        End Select
 
 
-                Next xi
-                t_file.Close()
+                    Next xi
+                End Using
         End Select
     End Sub
 
@@ -430,13 +430,13 @@ exitz:
                 Case "HAMMING"                                              'hamming window
                     WIN(Y) = 0.54 - 0.46 * Math.Cos(2 * Math.PI * x)
                 Case "HANN"                                                 'hann window
-                    WIN(Y) = 0.54 * (1 - Math.Cos(2 * Math.PI * x))
+                    WIN(Y) = 0.5 * (1 - Math.Cos(2 * Math.PI * x))
                 Case "BLACKMAN HARRIS"                                      'blackman-harris window
                     WIN(Y) = 0.35875 - 0.48829 * Math.Cos(2 * Math.PI * x) + 0.14128 * Math.Cos(4 * Math.PI * x) - 0.01168 * Math.Cos(6 * Math.PI * x)
                 Case "WELCH"                                                'welch window
-                    WIN(Y) = 1 - (((Y - (((size * 2) - 1) / 2)) / (((size * 2) - 1) / 2)) ^ 2)
+                    WIN(Y) = 1 - (((Y - (((size * t) - 1) / 2)) / (((size * t) - 1) / 2)) ^ 2)
                 Case "TRIANGLE"                                             'triangular window
-                    WIN(Y) = 1 - ((2 * Math.Abs(Y - ((size * 2 - 1) / 2))) / (size * 2 - 1))
+                    WIN(Y) = 1 - ((2 * Math.Abs(Y - ((size * t - 1) / 2))) / (size * t - 1))
                 Case "BLACKMANN"                                            'blackmann window
                     WIN(Y) = 0.42323 - 0.49755 * Math.Cos(2 * Math.PI * x) + 0.07922 * Math.Cos(4 * Math.PI * x)
                 Case "FLAT TOP"                                             'flat top window
@@ -569,7 +569,7 @@ exitLoop:
         End Select
 
         ' The bin index is counted from 1. Example: bin 255 at 48.83 Hz gives 12500 Hz.
-        FFT_resultfreq = CType(((FFT_resultbin + 1) * FFT_binvalue), Short)
+        FFT_resultfreq = CType(((FFT_resultbin + 1) * FFT_binvalue), Integer)
         FFT_dopshift = FFT_resultfreq
 
         Select Case Pos
@@ -579,7 +579,7 @@ exitLoop:
 
         Select Case FFT_dopshift > FFT_maxfreq
             Case True
-                FFT_dopshift = CType((FFT_dopshift - (2 * FFT_maxfreq)), Short)
+                FFT_dopshift = CType((FFT_dopshift - (2 * FFT_maxfreq)), Integer)
         End Select
 
         FFT_peak = peakvalue

@@ -95,28 +95,38 @@ Partial Public Class Diagnostic
         ' nothing.
         ReDim REX(N - 1)
         ReDim IMX(N - 1)
-        ReDim twiddle(CInt(N / 2 - 1))
-        For twIdx = 0 To N / 2 - 1
+        ReDim twiddle(CInt(N / 2))
+        For twIdx = 0 To N / 2
             ' twiddle(N/2-k) equals -cos(pi*k/N), so -twiddle(halfIdx) supplies the cosine.
             twiddle(CInt(twIdx)) = CInt(-Math.Round(Math.Sin(twIdx * Math.PI / N) * 2147483647.0))
         Next
         DSO_Debug("FFT TRACE", twiddle, twiddle, vbCrLf & "4/5a. Generate TWIDDLE FACTORS - Sinewave Table = 1/2 or full wave", "DEC")
 
-        For kIdx = 1 To N \ 2 - 1
-            ' Each pass writes bin k and its mirror N-k, so the loop covers only half the bins.
-            mirror = N - kIdx
-            halfIdx = N \ 2 - kIdx
-            frSum = fr(kIdx) + fr(mirror)
-            frDiff = fr(kIdx) - fr(mirror)
-            frDiffRev = fr(mirror) - fr(kIdx)
-            fiSum = fi(kIdx) + fi(mirror)
-            fiDiff = fi(kIdx) - fi(mirror)
-            fiDiffRev = fi(mirror) - fi(kIdx)
-            REX(kIdx) = frSum + (FIX_MPY32(fiSum, -twiddle(halfIdx)) - FIX_MPY32(frDiffRev, twiddle(kIdx)))
-            IMX(kIdx) = fiDiff + (FIX_MPY32(fiSum, twiddle(kIdx)) + FIX_MPY32(frDiffRev, -twiddle(halfIdx)))
-            REX(mirror) = frSum + (FIX_MPY32(fiSum, twiddle(halfIdx)) - FIX_MPY32(frDiff, twiddle(kIdx)))
-            IMX(mirror) = fiDiffRev + (FIX_MPY32(fiSum, twiddle(kIdx)) + FIX_MPY32(frDiff, twiddle(halfIdx)))
-        Next
+        ' Two channels are I and Q, one complex signal, so the FFT above is already its spectrum.
+        ' One channel's packed real samples are separated: each pass writes bin k and its mirror
+        ' N-k, k = N/2 being its own mirror, and the DC bin is the sum of the two halves.
+        If Chans = 1 Then
+            REX(0) = 2.0 * fr(0) + 2.0 * fi(0)
+            For kIdx = 1 To N \ 2
+                mirror = N - kIdx
+                halfIdx = N \ 2 - kIdx
+                frSum = fr(kIdx) + fr(mirror)
+                frDiff = fr(kIdx) - fr(mirror)
+                frDiffRev = fr(mirror) - fr(kIdx)
+                fiSum = fi(kIdx) + fi(mirror)
+                fiDiff = fi(kIdx) - fi(mirror)
+                fiDiffRev = fi(mirror) - fi(kIdx)
+                REX(kIdx) = frSum + (FIX_MPY32(fiSum, -twiddle(halfIdx)) - FIX_MPY32(frDiffRev, twiddle(kIdx)))
+                IMX(kIdx) = fiDiff + (FIX_MPY32(fiSum, twiddle(kIdx)) + FIX_MPY32(frDiffRev, -twiddle(halfIdx)))
+                REX(mirror) = frSum + (FIX_MPY32(fiSum, twiddle(halfIdx)) - FIX_MPY32(frDiff, twiddle(kIdx)))
+                IMX(mirror) = fiDiffRev + (FIX_MPY32(fiSum, twiddle(kIdx)) + FIX_MPY32(frDiff, twiddle(halfIdx)))
+            Next
+        Else
+            For kIdx = 0 To N - 1
+                REX(kIdx) = fr(kIdx)
+                IMX(kIdx) = fi(kIdx)
+            Next
+        End If
         DSO_Debug("FFT TRACE", REX, IMX, vbCrLf & "4. EVEN/ODD SEPARATION. REX() & IMX() frequency domain (size = N/2) is separated by even/odd decomposition", "")
         FFT_loaded = 1
     End Sub

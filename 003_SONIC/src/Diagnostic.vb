@@ -12,11 +12,11 @@ Partial Public Class Diagnostic
     Dim FFT_peak As Double
     ''' <summary>
     ''' Int16 holds at most 32767. Assigning a larger result raises OverflowException while integer
-    ''' overflow checks are on.
+    ''' overflow checks are on, so the frequencies, which reach twice FFT_maxfreq, are Integers.
     ''' </summary>
     Dim FFT_resultbin As Int16
-    Dim FFT_resultfreq As Int16
-    Dim FFT_dopshift As Int16
+    Dim FFT_resultfreq As Integer
+    Dim FFT_dopshift As Integer
     Dim Fq1 As Int16
     Dim Fq2 As Int16
     Dim Nq1 As Int16

@@ -71,9 +71,9 @@ Public Class GC
     End Sub
 
     Private Sub ForwardB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ForwardB.Click
-        ' Does nothing unless CBUF has reached LBUF.
+        ' Does nothing unless CBUF has reached LBUF; then the shown screen's start and time.
         If CBUF < LBUF Then Return
-        CBUF = HBUF
+        CBUF = HBUF : TCUR = TOHL
     End Sub
 
     Private Sub YExpand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles YExpand.Click

@@ -26,17 +26,19 @@ Public Class Level
             nX = byteto16S(RBUF, 2)
             nY = byteto16S(RBUF, 4)
 
-            ' This drawing is not kept, so a repaint of PB1 erases it until the next tick.
-            Dim g As Graphics = PB1.CreateGraphics
-            g.Clear(Color.FloralWhite)
-            g.DrawLine(New Pen(Color.Black, 3), New Point(580 / 2, 0), New Point(580 / 2, 580 - 1))
-            g.DrawLine(New Pen(Color.Black, 3), New Point(0, 580 / 2), New Point(580 - 1, 580 / 2))
-            g.DrawString("FRONT", New Font("Microsoft San Serif", 30), Brushes.Black, 215, 580 / 29)
-            g.FillEllipse(New SolidBrush(Color.Gray), New Rectangle(580 / 3.8, 580 / 3.8, 274, 274))
-            g.FillEllipse(New SolidBrush(Color.Yellow), New Rectangle(190, 190, 200, 200))
-            ' Each tilt unit shifts the bubble 4 pixels against its sign; nX = 5 puts its left
-            ' edge at 170.
-            g.FillEllipse(New SolidBrush(Color.Black), New Rectangle(190 - nX * 8 / 2, 190 - nY * 8 / 2, 200, 200))
+            ' This drawing is not kept, so a repaint of PB1 erases it until the next tick. Its
+            ' surface, pen and font are released after each tick.
+            Using g As Graphics = PB1.CreateGraphics, pen As New Pen(Color.Black, 3), frontFont As New Font("Microsoft San Serif", 30)
+                g.Clear(Color.FloralWhite)
+                g.DrawLine(pen, New Point(580 / 2, 0), New Point(580 / 2, 580 - 1))
+                g.DrawLine(pen, New Point(0, 580 / 2), New Point(580 - 1, 580 / 2))
+                g.DrawString("FRONT", frontFont, Brushes.Black, 215, 580 / 29)
+                g.FillEllipse(Brushes.Gray, New Rectangle(580 / 3.8, 580 / 3.8, 274, 274))
+                g.FillEllipse(Brushes.Yellow, New Rectangle(190, 190, 200, 200))
+                ' Each tilt unit shifts the bubble 4 pixels against its sign; nX = 5 puts its left
+                ' edge at 170.
+                g.FillEllipse(Brushes.Black, New Rectangle(190 - nX * 8 / 2, 190 - nY * 8 / 2, 200, 200))
+            End Using
 
             If nX < 0 Then
                 Pulses = 1000

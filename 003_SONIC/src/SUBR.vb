@@ -674,7 +674,7 @@ Module SUBR
                     ' make_BIN must run before send_FIRM, which replaces WBUF with a fresh
                     ' 516-byte buffer.
                     make_BIN(Address, CounterForLine, MyFile)
-                    If (send_FIRM(Address, CounterForLine, False) <> 0) Then Exit Sub
+                    If (send_FIRM(Address, CounterForLine, False) <> 0) Then streamReader.Close() : MF.Cursor = Cursors.Default : Exit Sub
                     Address = Convert.ToInt32(Mid(lineRead, 2), 16)
                     CounterForLine = 4
                     ' Addresses above 16 bits need version 14 or later, with 255 treated as
@@ -704,7 +704,7 @@ Module SUBR
                     ' matches the data sent.
                     If CounterForLine > &H1FF Then
                         make_BIN(Address, CounterForLine, MyFile)
-                        If (send_FIRM(Address, CounterForLine, True) <> 0) Then Exit Sub
+                        If (send_FIRM(Address, CounterForLine, True) <> 0) Then streamReader.Close() : MF.Cursor = Cursors.Default : Exit Sub
                         Address += &H200
                         CounterForLine = 4
                     End If
@@ -1424,7 +1424,8 @@ Module SUBR
             Return True
         End If
 
-        If (MF.SFR_logCB.Checked = False) Then
+        ' With no record size read (a scheme that logs nothing) there are no records to show.
+        If (MF.SFR_logCB.Checked = False) Or GRAPH.lsiz = 0 Then
             MF.LOGS.Hide()
             Return True
         Else
@@ -1644,7 +1645,8 @@ Module SUBR
     End Function
     ''' <summary>
     ''' Reads size bytes from addr in 512-byte GETMEM chunks as text, each cut at its first null. A
-    ''' chunk whose read fails adds nothing, but addr still advances.
+    ''' chunk whose read fails gives "" and clears dev_FTU, so no cut description is kept and the
+    ''' next status reads both descriptions again.
     ''' </summary>
     Public Function get_channel_DESCR(ByVal addr As Integer, ByVal size As Integer) As String
         Dim v As Integer
@@ -1658,7 +1660,7 @@ Module SUBR
             WBUF(1) = com_GETMEM
             U16tobyte(WBUF, 2, v)
             U32tobyte(WBUF, 4, addr)
-            If sendreceive_FRAME(2 + v + 2, 3, 300, "Cancel") = 0 Then get_channel_DESCR += bytetostring(RBUF, 2, v)
+            If sendreceive_FRAME(2 + v + 2, 3, 300, "Cancel") = 0 Then get_channel_DESCR += bytetostring(RBUF, 2, v) Else MF.dev_FTU = "" : Return ""
             size -= v
             addr += v
         End While
@@ -1707,7 +1709,7 @@ Module SUBR
     ''' Example: s "&lt;A&gt;12&lt;/A&gt;" with f "&lt;A&gt;" gives "12".
     ''' </summary>
     Public Function get_PARAM(ByVal s As String, ByVal f As String, Optional ByVal t As String = "</", Optional ByVal d As String = "") As String
-        Dim i, j As Short
+        Dim i, j As Integer
 
         i = InStr(s, f)
         If (i = 0) Then Return d

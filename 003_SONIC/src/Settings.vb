@@ -173,7 +173,10 @@ Public Class Settings
         ' its sections match the new options before it is redisplayed.
         If (opt <> CDT(5)) Then
             opt = CDT(5)
-            PNL1.Controls.Clear()
+            ' Disposing each control releases its window and takes it out of the panel.
+            While PNL1.Controls.Count > 0
+                PNL1.Controls(0).Dispose()
+            End While
             Call make_CDT()
         End If
         MF.LBBot.Text = ""
@@ -333,11 +336,12 @@ Public Class Settings
                     For sc As Integer = 0 To mtb(n).Text.Length - 1
                         a(soff(n) + sc) = Asc(Mid(mtb(n).Text, sc + 1, 1))
                     Next
-                    ' A one-character field gets no terminator. Longer text is followed by CR LF,
-                    ' so it takes text length plus two bytes.
+                    ' A one-character field gets no terminator. Longer text is followed by CR LF
+                    ' as far as the field's sfmt bytes hold them; a full field needs none, as
+                    ' display_CDT stops after sfmt characters.
                     If mtb(n).Text.Length = 1 Then Continue For
-                    a(soff(n) + mtb(n).Text.Length) = 13
-                    a(soff(n) + mtb(n).Text.Length + 1) = 10
+                    If mtb(n).Text.Length < Val(sfmt(n)) Then a(soff(n) + mtb(n).Text.Length) = 13
+                    If mtb(n).Text.Length + 1 < Val(sfmt(n)) Then a(soff(n) + mtb(n).Text.Length + 1) = 10
                 Case &HA
                     ' Clears this bit and then sets it only when checked, keeping the rest of the
                     ' word, so several checkboxes can share one word.

@@ -58,6 +58,13 @@ Public Class Spectrum
         Me.Close()
     End Sub
 
+    Private Sub Spectrum_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        ' The drawing surface made on each load goes with the window, and so does the timer that
+        ' draws on it; the next load makes both again.
+        SpectrumTimer.Enabled = False
+        g.Dispose()
+    End Sub
+
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpectrumTimer.Tick
         SpectrumTimer.Interval = 5000
         update_DISPLAY()
@@ -105,14 +112,14 @@ Public Class Spectrum
             MessLbl.Text = "No Response"
             Return
         End If
-        ' Complex DFT of I - jQ, as forward flow turns I/Q clockwise (PWD_process counts that
-        ' positive); bin k of N at k * fs / N, shifted so 0 Hz sits in the centre.
+        ' Complex DFT of I + jQ, as in the DSO's FFT I & Q, where forward flow turns the Doppler
+        ' I/Q counter-clockwise; bin k of N at k * fs / N, shifted so 0 Hz sits in the centre.
         For k = 0 To N - 1
             Dim re As Double = 0, im As Double = 0
             For t = 0 To N - 1
                 Dim a As Double = 2 * Math.PI * ((k * t) Mod N) / N
-                re += I(t) * Math.Cos(a) - Q(t) * Math.Sin(a)
-                im -= I(t) * Math.Sin(a) + Q(t) * Math.Cos(a)
+                re += I(t) * Math.Cos(a) + Q(t) * Math.Sin(a)
+                im += Q(t) * Math.Cos(a) - I(t) * Math.Sin(a)
             Next
             mag((k + N \ 2) Mod N) = Math.Sqrt(re * re + im * im)
         Next

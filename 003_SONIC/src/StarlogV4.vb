@@ -51,9 +51,10 @@ Module StarlogV4
                 End If                          'set CDT logging all-all
             End If
 
-            ' Both sides of And are evaluated, so file_SCHEME runs whatever the field count. The
-            ' .sfd file name is the serial in five digits, e.g. 42 gives "00042.sfd".
-            If file_SCHEME(txtList(1)) And (txtList.Length = 3) Then ' file scheme check
+            ' file_SCHEME runs whenever a file is named, whatever the field count after it; a bare
+            ' PROG returns the status. The .sfd file name is the serial in five digits, e.g. 42
+            ' gives "00042.sfd".
+            If txtList.Length > 1 AndAlso file_SCHEME(txtList(1)) And (txtList.Length = 3) Then ' file scheme check
                 If My.Computer.FileSystem.FileExists(txtList(2) + "\" + Format$(MF.dev_SNUM, "00000") + ".sfd") Then
                     My.Computer.FileSystem.DeleteFile(txtList(2) + "\" + Format$(MF.dev_SNUM, "00000") + ".sfd")
                 End If

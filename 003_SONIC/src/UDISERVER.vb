@@ -91,7 +91,13 @@ Module UDISERVER
             Dim SVRThread As New Threading.Thread(SVRUp) : SVRThread.IsBackground = True ''so it wont freeze app on closing
             SVRThread.Start()
             '
-            While SVR_Running = False : Threading.Thread.Sleep(10) : End While
+            While SVR_Running = False And SVRThread.IsAlive : Threading.Thread.Sleep(10) : End While
+            If SVR_Running = False Then
+                MF.SFServerButton.BackColor = Color.PaleGreen
+                MF.SFServerButton.Text = "START DEBUG SERVER"
+                MF.LBBot.Text = "SERVER - UDP Port " & bindPort.ToString & " in use"
+                Return
+            End If
             MF.LBBot.Text = "SERVER - UDP Socket created & bind complete. Port: " & bindPort.ToString
 
             Frame_RCVD = False : Frame_SENT = False
@@ -123,9 +129,10 @@ Module UDISERVER
     Sub UDP_Receiver()
         If Frame_RCVD Then
             ' The frame must be at least 8 bytes, so the 16-bit value at PAYL_DATA read below
-            ' exists. A frame with a correct CRC appended high byte first, as Frame_SEND writes
-            ' it, is expected to give 0 here.
-            If Frame_IN.Length > PAYL_DATA + 1 AndAlso calc_CRC(Frame_IN, &HFFFF, 0, 0) = 0 And byteto16(Frame_IN, SITE_NUM) = MF.SVR_SiteNum.Value And Frame_IN(NODE_ADDR) = COMMUNICATOR_ADDRESS Then
+            ' exists; AndAlso skips the site and node reads of a shorter one. A frame with a
+            ' correct CRC appended high byte first, as Frame_SEND writes it, is expected to give 0
+            ' here.
+            If Frame_IN.Length > PAYL_DATA + 1 AndAlso calc_CRC(Frame_IN, &HFFFF, 0, 0) = 0 AndAlso byteto16(Frame_IN, SITE_NUM) = MF.SVR_SiteNum.Value AndAlso Frame_IN(NODE_ADDR) = COMMUNICATOR_ADDRESS Then
                 Frame_OUT_endpoint = Frame_IN_endpoint
                 ' Functions are numbered from 128, so Case 0 is CMD_ANNOUNCE and Case 2 is
                 ' CMD_SITE_DISCONNECT. Values below 128 give negatives, and any unlisted function
@@ -181,8 +188,14 @@ Module UDISERVER
         ipEndPoint.Port = bindPort
         ' Initialize the IP address and Get the port  
         Dim SVR_Socket As New Socket(ipAddress.AddressFamily, SocketType.Dgram, ProtocolType.Udp)
-        ' Initialize socket and bind to address and port
-        SVR_Socket.Bind(ipEndPoint)
+        ' Initialize socket and bind to address and port. A port in use ends the worker without
+        ' SVR_Running, which SVR_Open_Close reports.
+        Try
+            SVR_Socket.Bind(ipEndPoint)
+        Catch ex As SocketException
+            SVR_Socket.Close()
+            Return
+        End Try
         SVR_Running = True
 
         While SVR_Close = False
@@ -194,12 +207,15 @@ Module UDISERVER
             If Frame_RCVD = False And SVR_Socket.Available <> 0 Then
                 ' Create room for the incoming message
                 ReDim Frame_IN(2047)
-                ' Wait for incoming message()
-                Frame_RCVD_SIZE = SVR_Socket.ReceiveFrom(Frame_IN, Frame_IN_endpoint)
-                ' This trims the array so Length equals the datagram size. Datagrams up to 2048
-                ' bytes fit.
-                ReDim Preserve Frame_IN(Frame_RCVD_SIZE - 1)  '   this is correct to make it 0 to Frame_Rcvd_size -1 (index of the last byte)
-                Frame_RCVD = True
+                ' Wait for incoming message(). A receive error drops that datagram only.
+                Try
+                    Frame_RCVD_SIZE = SVR_Socket.ReceiveFrom(Frame_IN, Frame_IN_endpoint)
+                    ' This trims the array so Length equals the datagram size. Datagrams up to 2048
+                    ' bytes fit.
+                    ReDim Preserve Frame_IN(Frame_RCVD_SIZE - 1)  '   this is correct to make it 0 to Frame_Rcvd_size -1 (index of the last byte)
+                    Frame_RCVD = True
+                Catch ex As SocketException
+                End Try
             End If
             ' transmit
             If Frame_SENT Then
@@ -243,7 +259,8 @@ Module UDISERVER
                 Threading.Thread.Sleep(20)
                 Timer_Count -= 20
                 If Timer_Count < 0 Then
-                    udp_READ_trace(Frame_IN, "TOUT")
+                    ' Before any datagram has come there is no frame; an empty one is traced.
+                    udp_READ_trace(If(Frame_IN, New Byte() {}), "TOUT")
                     Return &HA   ' Just return
                 End If
             End While
@@ -256,8 +273,8 @@ Module UDISERVER
             ' Accepted frames are exactly header plus bufr long, so bufr receives the payload
             ' followed by the two trailing CRC bytes. This mirrors udp_WRITE, which drops bufr's
             ' last two bytes.
-            If Frame_IN.Length - SCM_HDR = bufr.Length AndAlso Frame_IN.Length > NODE_ADDR AndAlso calc_CRC(Frame_IN, &HFFFF, 0, 0) = 0 And byteto16(Frame_IN, SITE_NUM) = MF.SVR_SiteNum.Value _
-            And Frame_IN(SEQ_NUM) = Frame_SEQ And Frame_IN(NODE_ADDR) = MF.SVR_NodeAddr.Value Then  ' an expected frame - just about ready 
+            If Frame_IN.Length - SCM_HDR = bufr.Length AndAlso Frame_IN.Length > NODE_ADDR AndAlso calc_CRC(Frame_IN, &HFFFF, 0, 0) = 0 AndAlso byteto16(Frame_IN, SITE_NUM) = MF.SVR_SiteNum.Value _
+            AndAlso Frame_IN(SEQ_NUM) = Frame_SEQ AndAlso Frame_IN(NODE_ADDR) = MF.SVR_NodeAddr.Value Then  ' an expected frame - just about ready 
                 Exit While
             Else
                 udp_READ_trace(Frame_IN, "FAIL")
@@ -347,7 +364,13 @@ Module UDISERVER
         Dim buffer As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
         Dim timeout As Integer = 120
         ' default PAyland size is 32 byte + 20 byte Windows IP Hdr , Timeout after 120 ms and No fragmentation
-        Dim reply As System.Net.NetworkInformation.PingReply = pingSender.Send(s, timeout, buffer)
+        Dim reply As System.Net.NetworkInformation.PingReply
+        Try
+            reply = pingSender.Send(s, timeout, buffer)
+        Catch ex As Exception
+            ' An empty or unresolvable Server URL is shown as unknown; the server still starts.
+            Return "Unknown"
+        End Try
         ' Only the reply status and the replying address are used. The payload content is filler.
         If reply.Status = Net.NetworkInformation.IPStatus.Success Then
             Return reply.Address.ToString

@@ -152,3 +152,31 @@ Public Class TiltTests
         Assert.Equal("X-Axis 3  Y-Axis -9 - FRONT UP", Main.LBBot.Text)
     End Sub
 End Class
+
+''' <summary>A QSD stand-in logging a scheme that keeps no records (record size 0).</summary>
+Public Class NoRecordLine
+    Inherits QsdLine
+    Public Sub New()
+        MyBase.New("--line rs485", "{""Scheme"":true,""Scan"":2}")
+    End Sub
+End Class
+
+<Collection("QSD")>
+Public Class NoRecordTests
+    Implements IClassFixture(Of NoRecordLine)
+    ReadOnly Main As MF = QsdLine.Main
+    ReadOnly line As NoRecordLine
+
+    Public Sub New(ByVal line As NoRecordLine)
+        Me.line = line
+    End Sub
+
+    <Fact>
+    Public Sub Status_WithTheLogViewOn_ShowsNoRecords()
+        Main.SFR_logCB.Checked = True
+        line.Connect()
+        Assert.True(SUBR.GetStatus())
+        Assert.False(Main.LOGS.Visible)
+        Main.SFR_logCB.Checked = False
+    End Sub
+End Class

@@ -46,7 +46,36 @@ Public Class DiagnosticTests
             Assert.InRange(Reading("DopShift") - Tone()(0), -2 * binHz, 2 * binHz)
             Assert.InRange(Reading("Velocity") - Tone()(1), -2 * binHz * 0.4282, 2 * binHz * 0.4282)
         Next
+        ' The PWD channel turns the other way: FFT I & Q puts it at its negative frequency, which at
+        ' the fastest rate lies above 32767 Hz before the wrap.
+        Diagnostic.Chan1.Value = 3
+        Diagnostic.SmpRate.Value = 0
+        Diagnostic.FFTButton.PerformClick()
+        Dim bin As Double = Reading("BinResl")
+        Assert.InRange(Reading("DopShift") + Tone()(0), -2 * bin, 2 * bin)
+        Diagnostic.SmpRate.Value = 3
+        Diagnostic.Chan1.Value = 4
         Diagnostic.FFTBox.Text = "FFT I"
+        Diagnostic.DIAGreturn.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' FFT_CALC on one channel's packed real samples: a tone at a quarter of the sample rate lands
+    ''' in the middle bin N/2, and a constant in bin 0.
+    ''' </summary>
+    <Fact>
+    Public Sub FftCalc_RealSamplesKeepTheirMiddleAndDcBins()
+        Diagnostic.Show()
+        Dim x(1023) As Double
+        For t = 0 To 1023
+            x(t) = 1000 + 4000 * Math.Cos(Math.PI * t / 2)
+        Next
+        Member("REX", x)
+        Member("FFT_CALC_basic_int32", CShort(1024), CShort(1))
+        Dim re() As Double = CType(Member("REX"), Double()), im() As Double = CType(Member("IMX"), Double())
+        Dim mag() As Double = re.Select(Function(v, k) Math.Sqrt(v * v + im(k) * im(k))).ToArray()
+        Assert.Equal(256, Array.IndexOf(mag, mag.Max()))
+        Assert.InRange(re(0) / mag(256), 0.4, 0.6)
         Diagnostic.DIAGreturn.PerformClick()
     End Sub
 
@@ -80,7 +109,14 @@ Public Class DiagnosticTests
         Dim w() As Double = CType(Member("WIN"), Double())
         Assert.Equal(0, w(0), 6)
         Assert.Equal(w(1), w(7), 6)
-        Assert.Equal(1.08, w(4), 6)
+        Assert.Equal(1, w(4), 6)
+        ' Welch and triangle windows over size points (t = 1) are whole and symmetric.
+        For Each name As String In {"WELCH", "TRIANGLE"}
+            Member("FFT_Window", name, 9, 1)
+            w = CType(Member("WIN"), Double())
+            Assert.Equal(w(0), w(8), 6)
+            Assert.Equal(1, w(4), 6)
+        Next
         Member("FFT_Window", "NOTCH", 3, 1)
         Assert.Equal({0.0, 0.0, 0.0}, CType(Member("WIN"), Double()))
 
@@ -121,6 +157,13 @@ Public Class DiagnosticTests
         Assert.True(Tone()(1) > 0)
         Assert.True(Reading("Phase Shift") > 0)
         Assert.InRange(Reading("Velocity") - Tone()(1), -15, 15)
+        ' An RSSI setting drops the pairs under that share of the strongest possible vector (1.41
+        ' times the largest sample): at 80 % that is most of this tone's 256 pairs.
+        Diagnostic.PWDrssi.Value = 80
+        Diagnostic.PWDdisplay.Text = "TIME DOMAIN"
+        Diagnostic.PWDdisplay.Text = "PHASE SHIFT"
+        Assert.InRange(Reading("Samples"), 0, 128)
+        Diagnostic.PWDrssi.Value = 0
         Diagnostic.Chan1.Value = 4
         Diagnostic.DIAGreturn.PerformClick()
     End Sub

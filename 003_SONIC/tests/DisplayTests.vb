@@ -64,12 +64,15 @@ Public Class DisplayTests
                                ticks += 1
                                If ticks = 1 Then GC.CBRed.SelectedIndex = (GRAPH.Red + 1) Mod GC.CBRed.Items.Count
                                If ticks = 2 Then shown = GRAPH.HBUF : GC.ForwardB.PerformClick()
-                               If ticks = 3 Then t.Stop() : GC.ExitB.PerformClick()
+                               If ticks = 3 Then GC.ForwardB.PerformClick()
+                               If ticks = 4 Then t.Stop() : GC.ExitB.PerformClick()
                            End Sub
         t.Start()
         GRAPH.file_DISPLAY("GRAPH", big, "", 0)
         Assert.Equal(CUInt(head), shown)
         Assert.Equal(CUInt(head + GRAPH.Xwd * 14), GRAPH.HBUF)
+        ' > on the last screen draws it again, from its own start and time.
+        Assert.Equal(GRAPH.TOFL + CUInt(GRAPH.Xwd) * GRAPH.lint, GRAPH.TOHL)
         ' Refresh off again, as a second press of the QSD button leaves it.
         Main.SFRefreshTimer.Enabled = True
         Main.test_MODE()

@@ -103,6 +103,54 @@ Public Class DebugServerTests
             UDISERVER.Debug_MODE(False)
         Next
         UDISERVER.Frame_SENT = False
+        ' A datagram too short for a site number is dropped too.
+        UDISERVER.Frame_IN = {1, 0, 100}
+        UDISERVER.Frame_RCVD = True
+        UDISERVER.UDP_Receiver()
+        Assert.False(UDISERVER.Frame_RCVD)
+        Assert.False(UDISERVER.Site_in_Debug)
+    End Sub
+
+    ''' <summary>
+    ''' A read for the QSD drops a datagram too short to check, and times out when none comes, also
+    ''' before any datagram has ever come.
+    ''' </summary>
+    <Fact>
+    Public Sub UdpRead_DropsAShortDatagram_AndTimesOut()
+        UDISERVER.Frame_IN = Nothing
+        UDISERVER.Frame_RCVD = False
+        Assert.Equal(&HA, UDISERVER.udp_READ(New Byte(4) {}))
+        UDISERVER.Frame_IN = {1, 0, 100}
+        UDISERVER.Frame_RCVD = True
+        Assert.Equal(&HA, UDISERVER.udp_READ(New Byte(4) {}))
+        Assert.False(UDISERVER.Frame_RCVD)
+    End Sub
+
+    ''' <summary>
+    ''' START DEBUG SERVER on a port that is in use reports it and stays stopped; a Server URL that
+    ''' cannot be pinged shows as unknown and the server starts.
+    ''' </summary>
+    <Fact>
+    Public Sub StartServer_PortInUse_OrAnUnknownServerUrl()
+        ' Mono binds with address reuse, so the port is taken for this socket alone.
+        Using taken As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Dgram, Net.Sockets.ProtocolType.Udp) With {.ExclusiveAddressUse = True}
+            taken.Bind(New Net.IPEndPoint(Net.IPAddress.Any, 3905))
+            Main.PortNum.Value = 3905
+            UDISERVER.SVR_Open_Close()
+            Assert.False(UDISERVER.SVR_Running)
+            Assert.Equal("START DEBUG SERVER", Main.SFServerButton.Text)
+            Assert.Equal("SERVER - UDP Port 3905 in use", Main.LBBot.Text)
+        End Using
+        Dim url As String = Main.ServerURL.Text
+        Main.ServerURL.Text = "nohost.invalid"
+        Try
+            UDISERVER.SVR_Open_Close()
+            Assert.True(UDISERVER.SVR_Running)
+            Assert.Equal("WAN: Unknown", Main.ServerWanIP.Text)
+        Finally
+            If UDISERVER.SVR_Running Then UDISERVER.SVR_Open_Close()
+            Main.ServerURL.Text = url
+        End Try
     End Sub
 
     ''' <summary>An announce from a site, byte 8 marking a bad CRC to be left in place.</summary>
@@ -146,6 +194,14 @@ Public Class StarlogV4Tests
         Assert.Equal("Date Time,Depth (mm),Velocity (mm/s),Flow (l/s),Temperature (C)", rows(0))
         Assert.True(rows.Length >= 3)
         Assert.True(File.Exists(dir & "/12345.sfd"))
+        qsd.Connect()
+    End Sub
+
+    <Fact>
+    Public Sub Prog_WithNoFileNamed_EndsWithItsStatus()
+        Dim p As Process = Sonic("PROG")
+        Assert.True(p.WaitForExit(30000))
+        Assert.Equal(0, p.ExitCode)
         qsd.Connect()
     End Sub
 

@@ -22,6 +22,51 @@ Public Class RuleTests
         Assert.NotEqual(0UI, COMIO.calc_CRC(f))
     End Sub
 
+    ''' <summary>
+    ''' A line with no device on it: a scan's probe fails at every rate and leaves the rate AUTO for
+    ''' the next port, and an SDI-12 command that nothing echoes comes back.
+    ''' </summary>
+    <Fact>
+    Public Sub ALineWithoutADevice_ProbeLeavesAutoBaud_Sdi12CommandReturns()
+        Dim near As String = qsd.Folder & "/empty-near"
+        Dim socat As Process = Process.Start("socat", "pty,raw,echo=0,link=" & near & " pty,raw,echo=0,link=" & qsd.Folder & "/empty-far")
+        Try
+            While Not File.Exists(near)
+                Threading.Thread.Sleep(50)
+            End While
+            COMIO.com_BAUDRATE = "AUTO"
+            Assert.False(COMIO.com_OPEN(near, "AUTO"))
+            Assert.Equal("AUTO", COMIO.com_BAUDRATE)
+
+            COMIO.com_PORTNAME = near
+            COMIO.SD_com_OPEN()
+            COMIO.SDWBUF = "I"
+            Dim send As New Threading.Thread(Sub() COMIO.SD_send_FRAME()) With {.IsBackground = True}
+            send.Start()
+            Assert.True(send.Join(3000))
+        Finally
+            COMIO.com_CLOSE()
+            socat.Kill()
+            qsd.Connect()
+        End Try
+    End Sub
+
+    ''' <summary>A text field filled to its size takes no CR LF, which would run into the next field.</summary>
+    <Fact>
+    Public Sub RefreshCdt_AFullTextFieldStaysInsideIt()
+        Dim t As Type = GetType(SONIC.Settings)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Dim s As New SONIC.Settings()
+        t.GetField("styp", flags).SetValue(s, New UShort() {6, 6})
+        t.GetField("soff", flags).SetValue(s, New UShort() {4, 0})
+        t.GetField("sfmt", flags).SetValue(s, New String() {"4", "4"})
+        t.GetField("mtb", flags).SetValue(s, New MaskedTextBox() {New MaskedTextBox With {.Text = "EF"}, New MaskedTextBox With {.Text = "ABCD"}})
+        Dim a(7) As Byte
+        s.refresh_CDT(a)
+        Assert.Equal(Text.Encoding.ASCII.GetBytes("ABCDEF" & vbCrLf), a)
+        s.Dispose()
+    End Sub
+
     <Fact>
     Public Sub ByteConversions_LittleEndianAndSigned()
         Dim b(7) As Byte

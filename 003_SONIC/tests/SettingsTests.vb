@@ -127,6 +127,25 @@ Public Class SettingsTests
         File.Delete(Main.SFCFile)
     End Sub
 
+    ''' <summary>
+    ''' Configure SONIC opened again, when no start preselects its type and baud: a port chosen
+    ''' first keeps the type and baud set.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfigureSonic_APortChosenFirst_KeepsTheTypeAndBaud()
+        COMIO.com_PORTNAME = "AUTO"
+        COMIO.com_TYPE = "RS-485"
+        COMIO.com_BAUDRATE = "AUTO"
+        Config.Show()
+        Config.Close()
+        Config.Show()
+        Config.ComPort.SelectedItem = qsd.Port
+        Config.Close()
+        Assert.Equal(qsd.Port, COMIO.com_PORTNAME)
+        Assert.Equal("RS-485", COMIO.com_TYPE)
+        Assert.True(SUBR.find_QSD())
+    End Sub
+
     <Fact>
     Public Sub IoTrace_RecordsEachExchangeInTheDataFolder()
         Directory.CreateDirectory(Main.SFDPath)

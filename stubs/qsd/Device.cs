@@ -497,8 +497,10 @@ class Device
 
     /// <summary>
     /// DSOGET: I/Q samples of the window DSOSAMPL set. The Doppler and PWD channels carry the
-    /// tone of the velocity (the PWD channel that of its gate bin), turning clockwise for flow
-    /// forward, plus noise; a sample is one or two 16-bit words each for I and Q.
+    /// tone of the velocity (the PWD channel that of its gate bin), plus noise. For flow forward
+    /// the PWD channel turns clockwise, as SONIC's PWD_process counts it, and the Doppler channels
+    /// counter-clockwise, at the positive frequency of SONIC's FFT I &amp; Q; a sample is one or
+    /// two 16-bit words each for I and Q.
     /// </summary>
     byte[] Samples(byte[] f, int offset, int count)
     {
@@ -515,7 +517,7 @@ class Device
             double t = (offset + i) * period[rate] * 1e-6;
             double w = 2 * Math.PI * fd * t;
             double iv, qv;
-            if (ch >= 3) { iv = amplitude * Math.Cos(w); qv = -amplitude * Math.Sin(w); }
+            if (ch >= 3) { iv = amplitude * Math.Cos(w); qv = (ch == 3 ? -1 : 1) * amplitude * Math.Sin(w); }
             else { iv = amplitude * Math.Sin(2 * Math.PI * 50 * t) * (ch + 1) / 3; qv = 0; }
             if (hpf == 0) iv += 150;    // DC offset that the HP filter removes
             iv = Math.Max(-full, Math.Min(full, iv + noise.Next(-60, 61))) * scale;
