@@ -240,11 +240,11 @@ namespace BablestarTester
 
             // The float format starts with the address as a float, followed by the seconds and
             // channel count as floats at offsets 7 and 11.
-            var f = getFloat(ref response, 3);
+            var f = getFloat(response, 3);
             if ((int)f != addr) throw new InvalidResponseException();
 
-            var seconds = getFloat(ref response, 7);
-            var channels = getFloat(ref response, 11);
+            var seconds = getFloat(response, 7);
+            var channels = getFloat(response, 11);
 
             if (channels == 0)
             {
@@ -266,7 +266,7 @@ namespace BablestarTester
             // The reply must hold the 4-byte address float plus 4 bytes per channel, starting at
             // offset 3.
             if (response.Length < 3 + response[2] || 3 + response[2] < 7 + channels * 4) throw new InvalidResponseException();
-            f = getFloat(ref response, 3);
+            f = getFloat(response, 3);
 
             if ((int)f != addr) throw new InvalidResponseException();
 
@@ -280,7 +280,7 @@ namespace BablestarTester
 
             for (int i = 0; i < channels * 4; i += 4)
             {
-                f = getFloat(ref response, 7 + i);
+                f = getFloat(response, 7 + i);
                 // Each float spans two registers. The value is stored on the second register of
                 // each pair after the address pair.
                 setValue(registers, 30003 + addr + (i / 2), f.ToString());
@@ -307,14 +307,12 @@ namespace BablestarTester
         /// Reverses the 4 bytes because the device sends the float big-endian, while BitConverter
         /// reads little-endian on Windows.
         /// </summary>
-        private float getFloat(ref byte[] payload, int offset)
+        private float getFloat(byte[] payload, int offset)
         {
             byte[] floatBytes = new byte[4];
             Array.Copy(payload, offset, floatBytes, 0, 4);
             Array.Reverse(floatBytes);
-            float val = BitConverter.ToSingle(floatBytes, 0);
-
-            return val;
+            return BitConverter.ToSingle(floatBytes, 0);
         }
 
         private byte[] sendPayload(byte[] payload)
