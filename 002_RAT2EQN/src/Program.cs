@@ -317,8 +317,7 @@ namespace RAT2EQN
                 string path = Path.GetDirectoryName(new Uri(System.Reflection.Assembly.GetExecutingAssembly().CodeBase).LocalPath);  //need the file Path not the URL.
                 // A relative source is taken from the executable's folder, not the working
                 // directory.
-                string file = Path.Combine(path, source);
-                return file;
+                return Path.Combine(path, source);
             }
         }
 

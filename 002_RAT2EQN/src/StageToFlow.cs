@@ -520,15 +520,13 @@ namespace RAT2EQN
 				current = spline[i];
 				if (current.Start <= stage)
 				{
-					var result = current.LeadingCoefficient * Math.Pow(stage, 2) + current.LinearCoefficient * stage + current.ConstantCoefficient;
-					return result;
+					return current.LeadingCoefficient * Math.Pow(stage, 2) + current.LinearCoefficient * stage + current.ConstantCoefficient;
 				}
 			}
 			// Here current is spline[0], the last segment tried.
 			if (current != null)
 			{
-				var result = current.LeadingCoefficient * Math.Pow(stage, 2) + current.LinearCoefficient * stage + current.ConstantCoefficient;
-				return result;
+				return current.LeadingCoefficient * Math.Pow(stage, 2) + current.LinearCoefficient * stage + current.ConstantCoefficient;
 			}
 			throw new IndexOutOfRangeException();
 		}
@@ -575,45 +573,44 @@ namespace RAT2EQN
 						reduceBase10(current.ConstantCoefficient / FlowResolution, out cIc, out cPower);
 					}
 					// emulate integer conversion and calculation on V4 recorders
-					var caseOne = Math.Pow(basePower, aPower);
+					var aScale = Math.Pow(basePower, aPower);
 					int aInt;
-					if (caseOne > 0)
+					if (aScale > 0)
 					{
 						// Each term is cast to int on its own, so truncation toward zero happens
 						// per term before the sum, as on the recorder.
-						aInt = (int)((actualStage * actualStage * aIc * caseOne));
+						aInt = (int)((actualStage * actualStage * aIc * aScale));
 					}
 					else
 					{
-						caseOne = (int)(1.0 / caseOne);
-						aInt = (int)((actualStage * actualStage * aIc / caseOne));
+						aScale = (int)(1.0 / aScale);
+						aInt = (int)((actualStage * actualStage * aIc / aScale));
 					}
-					var caseTwo = Math.Pow(basePower, bPower);
+					var bScale = Math.Pow(basePower, bPower);
 					int bInt;
-					if (caseTwo > 0)
+					if (bScale > 0)
 					{
-						bInt = (int)((actualStage * bIc * caseTwo));
+						bInt = (int)((actualStage * bIc * bScale));
 					}
 					else
 					{
-						caseTwo = (int)(1.0 / caseTwo);
-						bInt = (int)((actualStage * bIc / caseTwo));
+						bScale = (int)(1.0 / bScale);
+						bInt = (int)((actualStage * bIc / bScale));
 					}
-					var caseThree = Math.Pow(basePower, cPower);
+					var cScale = Math.Pow(basePower, cPower);
 					int cInt;
-					if (caseThree > 0)
+					if (cScale > 0)
 					{
-						cInt = (int)(cIc * caseThree);
+						cInt = (int)(cIc * cScale);
 					}
 					else
 					{
-						caseThree = (int)(1.0 / caseThree);
-						cInt = (int)((cIc / caseThree));
+						cScale = (int)(1.0 / cScale);
+						cInt = (int)((cIc / cScale));
 					}
 					// The sum is in flow-resolution counts. Multiplying by FlowResolution returns
 					// it to flow units for the report.
-					var result = (aInt + bInt + cInt) * FlowResolution;
-					return result;
+					return (aInt + bInt + cInt) * FlowResolution;
 				}
 			}
 			throw new IndexOutOfRangeException();
@@ -712,13 +709,13 @@ namespace RAT2EQN
 				power = 0;
 				return;
 			}
-			var icCase = (int) Math.Round(corrected, 0);
+			var roundedIc = (int) Math.Round(corrected, 0);
 			// Doubles or halves until the rounded value lies in 16384..32766, giving ic 15
 			// significant bits. E.g. 0.75 becomes 24576 with power -15, since 24576 * 2^-15 =
 			// 0.75.
-			while (icCase < 16384 || corrected >= 32767.0) // 2^14, 32767 is max int
+			while (roundedIc < 16384 || corrected >= 32767.0) // 2^14, 32767 is max int
 			{
-				if (icCase < 16384)
+				if (roundedIc < 16384)
 				{
 					corrected = corrected * 2;
 					power = power - 1;
@@ -728,7 +725,7 @@ namespace RAT2EQN
 					corrected = corrected / 2;
 					power = power + 1;
 				}
-				icCase = (int)Math.Round(corrected, 0);
+				roundedIc = (int)Math.Round(corrected, 0);
 			}
 			ic = (int)Math.Round((corrected * sign), 0, MidpointRounding.AwayFromZero);
 		}
@@ -846,7 +843,7 @@ namespace RAT2EQN
 			{
 				var idx = 1;
 				int aIc, aPower, bIc, bPower, cIc, cPower;
-				var floatFormat = "#0";
+				var integerFormat = "#0";
 				foreach (var item in Rating.CompressedSpline)
 				{
 					reduceBase2(item.LeadingCoefficient * Math.Pow(StageResolution, 2) / FlowResolution, out aIc, out aPower);
@@ -855,32 +852,32 @@ namespace RAT2EQN
 					writer.WriteLine("; polynomial " + idx);
 					// Start and End are stored as counts of StageResolution, matching the
 					// truncated counts used by interpolateLoggerApproximation.
-					writer.WriteLine("\t.word\t" + (item.Start / StageResolution).ToString(floatFormat)); // Start in stage resolution
+					writer.WriteLine("\t.word\t" + (item.Start / StageResolution).ToString(integerFormat)); // Start in stage resolution
 					// End is written as the last whole count inside the segment, one resolution
 					// step below End.
-					writer.WriteLine("\t.word\t" + ((item.End - StageResolution) / StageResolution).ToString(floatFormat)); // End in stage resolution
-					writer.WriteLine("\t.word\t" + (aIc).ToString(floatFormat)); // X^2
-					writer.WriteLine("\t.byte\t" + aPower.ToString(floatFormat));
-					writer.WriteLine("\t.word\t" + (bIc).ToString(floatFormat)); // X
-					writer.WriteLine("\t.byte\t" + bPower.ToString(floatFormat));
-					writer.WriteLine("\t.word\t" + cIc.ToString(floatFormat)); // C
-					writer.WriteLine("\t.byte\t" + cPower.ToString(floatFormat));
+					writer.WriteLine("\t.word\t" + ((item.End - StageResolution) / StageResolution).ToString(integerFormat)); // End in stage resolution
+					writer.WriteLine("\t.word\t" + (aIc).ToString(integerFormat)); // X^2
+					writer.WriteLine("\t.byte\t" + aPower.ToString(integerFormat));
+					writer.WriteLine("\t.word\t" + (bIc).ToString(integerFormat)); // X
+					writer.WriteLine("\t.byte\t" + bPower.ToString(integerFormat));
+					writer.WriteLine("\t.word\t" + cIc.ToString(integerFormat)); // C
+					writer.WriteLine("\t.byte\t" + cPower.ToString(integerFormat));
 					idx++;
 				}
 				// The terminator's last entry is the top flow in flow-resolution counts. E.g.
 				// 123.45 at resolution 0.01 writes 12345.
 				var highIc = Interpolate(Rating.CompressedSpline[Rating.CompressedSpline.Count - 1].End) / FlowResolution;
 				writer.WriteLine("; End of table");
-				writer.WriteLine("\t.word\t" + (0).ToString(floatFormat));
-				writer.WriteLine("\t.word\t" + (0).ToString(floatFormat));
-				writer.WriteLine("\t.dword\t" + highIc.ToString(floatFormat));
+				writer.WriteLine("\t.word\t" + (0).ToString(integerFormat));
+				writer.WriteLine("\t.word\t" + (0).ToString(integerFormat));
+				writer.WriteLine("\t.dword\t" + highIc.ToString(integerFormat));
 			}
 		}
 
 		private void writeV4TabFile(string tabFile, bool fullOutput)
 		{
 			var stageAtFlowZero = Rating.CompressedSpline[0].Start;
-			var floatFormat = "#0"; // need to produce EDF on recorder
+			var integerFormat = "#0"; // need to produce EDF on recorder
 			// Stages are shifted so the lowest segment starts at zero. The shift is written to the
 			// header as rat2eqn_stage_off.
 			var adjusted = offsetToZero(Rating.CompressedSpline, stageAtFlowZero);
@@ -897,16 +894,16 @@ namespace RAT2EQN
 					reduceBase10(Math.Round(item.ConstantCoefficient, 4), out cIc, out cPower); // force rounding for logger to ensure that precision is lost at the same time. (uses floor on results)
 					writer.WriteLine("; polynomial " + idx);
 					// The "#0" format rounds Start and End to whole numbers.
-					writer.WriteLine("\t.word\t" + (item.Start).ToString(floatFormat) + "\t; Lower stage range"); // stage
-					writer.WriteLine("\t.word\t" + (item.End).ToString(floatFormat) + "\t; Upper stage range"); // stage
-					writer.WriteLine("\t.word\t" + (aIc).ToString(floatFormat) + "\t; X^2 coefficient");
-					writer.WriteLine("\t.byte\t" + aPower.ToString(floatFormat) + "\t; X^2 power");
+					writer.WriteLine("\t.word\t" + (item.Start).ToString(integerFormat) + "\t; Lower stage range"); // stage
+					writer.WriteLine("\t.word\t" + (item.End).ToString(integerFormat) + "\t; Upper stage range"); // stage
+					writer.WriteLine("\t.word\t" + (aIc).ToString(integerFormat) + "\t; X^2 coefficient");
+					writer.WriteLine("\t.byte\t" + aPower.ToString(integerFormat) + "\t; X^2 power");
 					writer.WriteLine("\t.byte\t0\t; Spare");
-					writer.WriteLine("\t.word\t" + (bIc).ToString(floatFormat) + "\t; X coefficient");
-					writer.WriteLine("\t.byte\t" + bPower.ToString(floatFormat) + "\t; X power");
+					writer.WriteLine("\t.word\t" + (bIc).ToString(integerFormat) + "\t; X coefficient");
+					writer.WriteLine("\t.byte\t" + bPower.ToString(integerFormat) + "\t; X power");
 					writer.WriteLine("\t.byte\t0\t; Spare");
-					writer.WriteLine("\t.word\t" + cIc.ToString(floatFormat) + "\t; C coefficient");
-					writer.WriteLine("\t.byte\t" + cPower.ToString(floatFormat) + "\t; C power");
+					writer.WriteLine("\t.word\t" + cIc.ToString(integerFormat) + "\t; C coefficient");
+					writer.WriteLine("\t.byte\t" + cPower.ToString(integerFormat) + "\t; C power");
 					writer.WriteLine("\t.byte\t0\t; Spare");
 					idx++;
 				}
