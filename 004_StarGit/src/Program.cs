@@ -228,7 +228,7 @@ namespace StarGit
         var commits = repo.GetCommits(_branch).ToList();
         // Takes the newest commit of the branch; an empty list makes commits[0] throw, which the
         // catch below reports.
-        string remoteVersion = (commits[0]).ShortId;
+        string remoteVersion = commits[0].ShortId;
 
         // If the versions match we can exit
         if (localVersion == remoteVersion)
@@ -265,7 +265,7 @@ namespace StarGit
             FileData file = await repo.Files.GetAsync(treeItem.Path, _branch);
             // Tree paths use '/', so they are converted before joining; e.g. "src/a.txt" becomes
             // "src\a.txt" on Windows.
-            string fullPath = _output + (Path.DirectorySeparatorChar) + treeItem.Path.Replace('/', Path.DirectorySeparatorChar); // GitLab return a forward /
+            string fullPath = _output + Path.DirectorySeparatorChar + treeItem.Path.Replace('/', Path.DirectorySeparatorChar); // GitLab return a forward /
 
             // File content arrives base64-encoded; decoding to bytes and writing them keeps binary
             // files unchanged.
