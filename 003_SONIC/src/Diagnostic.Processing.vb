@@ -181,7 +181,7 @@ Partial Public Class Diagnostic
                 ' hold that bin's frequency in Hz.
                 For a = 0 To REX.Length - 1                                         'Get Median Offset 
                     zm = CInt(zm + REX(a))
-                    Select Case zm >= CType((t / 2), Double)
+                    Select Case zm >= t / 2
                         Case True
                             zm = CType(a * mppz, Integer)
                             GoTo exitz
@@ -194,9 +194,9 @@ exitz:
                 End Select
 
                 ' Adding 0.001 avoids division by zero when no pairs were kept.
-                pwr = CType(pwr / (t + CType(0.001, Double)), Long)                         'Power
-                phsx = phsx / (t + CType(0.001, Double))                                    'Phase Shift
-                ave = ave / (t + CType(0.001, Double))                                      'Average Velocity
+                pwr = CType(pwr / (t + 0.001), Long)                         'Power
+                phsx = phsx / (t + 0.001)                                    'Phase Shift
+                ave = ave / (t + 0.001)                                      'Average Velocity
 
                 XLbl.Text = "0            kHz            " + CType(hz / 1000, String)
                 FFT_maxfreq = 1
@@ -544,7 +544,7 @@ exitz:
                     mz = mz - REX(Y)
                     Select Case mz < 0
                         Case True
-                            peakvalue = CType(REX(Y - 1), Double)   'this is the peak value
+                            peakvalue = REX(Y - 1)   'this is the peak value
                             FFT_resultbin = CType(Y - 1, Short)         'this is the peak value's index
                             GoTo exitLoop
                     End Select
@@ -556,7 +556,7 @@ exitLoop:
 
         ' Example: rate 10 gives 50000 Hz, and with 1024 bins FFT_binvalue is 48.83 Hz. The bins
         ' of an I & Q FFT span the whole sample rate, twice FFT_maxfreq.
-        FFT_maxfreq = CType(500000 / rate, Double)                'Load maximum frequency
+        FFT_maxfreq = 500000 / rate                'Load maximum frequency
         FFT_binvalue = FFT_maxfreq * DSOchan / REX.Length        'Load the value of an integer bin
         XLbl.Text = "0            kHz            " + CType((FFT_maxfreq / 1000), String)
 
@@ -565,7 +565,7 @@ exitLoop:
             Case True
                 XTBar.Maximum = 0
             Case Else
-                XTBar.Maximum = CType((DSOsamp * DSOchan) / 512 - 2, Double)
+                XTBar.Maximum = (DSOsamp * DSOchan) / 512 - 2
         End Select
 
         ' The bin index is counted from 1. Example: bin 255 at 48.83 Hz gives 12500 Hz.
@@ -606,13 +606,13 @@ exitLoop:
         ' then shifting once more rounds the last bit. Example: 16384 * 16384 (0.5 * 0.5) gives
         ' 268435456 >> 14 = 16384, then (16384 + 1) >> 1 = 8192 (0.25). Inputs within Short range
         ' keep the product within Integer.
-        Return CType((((((CType(a, Integer) * CType(b, Integer) >> 14)) + 1) >> 1)), Short)
+        Return CType((((a * b) >> 14) + 1) >> 1, Short)
     End Function
 
     Private Function FIX_MPY32(ByVal a As Long, ByVal b As Long) As Integer
         ' Same rounding in Q31: a*b / 2^31 rounded to nearest. Inputs within Integer range keep
         ' the product within Long.
-        Return CType((((((CType(a, Long) * CType(b, Long)) >> 30)) + 1) >> 1), Integer)
+        Return CType((((a * b) >> 30) + 1) >> 1, Integer)
     End Function
 
 End Class

@@ -485,7 +485,7 @@ Module SUBR
                 ' An existing data file for this scheme and serial is renamed with a _yyMMdd_HHmm
                 ' suffix, so the next unload builds a new file.
                 If MF.StarlogV4Mode = False Then
-                    BinFile = DirectCast(MF.SFDPath & "\" & scheme_FILENAME(bytetostring(wBuffer, 80, 8)) & "_" & Format(MF.dev_SNUM, "00000") & ".sfd", String)
+                    BinFile = MF.SFDPath & "\" & scheme_FILENAME(bytetostring(wBuffer, 80, 8)) & "_" & Format(MF.dev_SNUM, "00000") & ".sfd"
                     If (System.IO.File.Exists(BinFile)) Then
                         Rename(BinFile, Replace(BinFile, ".sfd", "_") & Date.Now.ToString("yyMMdd_HHmm") & ".sfd")
                     End If
@@ -534,7 +534,7 @@ Module SUBR
         MF.LBBot.Text = "SCHEME - Initialised"
         If MF.StarlogV4Mode = False Then
             ' Uses the scheme name kept from the last status read.
-            BinFile = DirectCast(MF.SFDPath & "\" & scheme_FILENAME(MF.dev_SCH) & "_" & Format(MF.dev_SNUM, "00000") & ".sfd", String)
+            BinFile = MF.SFDPath & "\" & scheme_FILENAME(MF.dev_SCH) & "_" & Format(MF.dev_SNUM, "00000") & ".sfd"
             If (System.IO.File.Exists(BinFile)) Then
                 Rename(BinFile, Replace(BinFile, ".sfd", "_") & Date.Now.ToString("yyMMdd_HHmm") & ".sfd")
             End If
@@ -883,9 +883,9 @@ Module SUBR
         ' A non-empty argument is a folder and becomes the data folder.
         If MyFile <> "" Then MF.SFDPath = MyFile
         If MF.StarlogV4Mode = True Then
-            MyFile = DirectCast(MF.SFDPath + "\" + Format(last_rec, "00000") + ".sfd", String)
+            MyFile = MF.SFDPath + "\" + Format(last_rec, "00000") + ".sfd"
         Else
-            MyFile = DirectCast(MF.SFDPath & "\" & scheme_FILENAME(bytetostring(RBUF, C_SCHEME + C_SNAM, 8)) & "_" & Format(last_rec, "00000") & ".sfd", String)
+            MyFile = MF.SFDPath & "\" & scheme_FILENAME(bytetostring(RBUF, C_SCHEME + C_SNAM, 8)) & "_" & Format(last_rec, "00000") & ".sfd"
         End If
         If System.IO.File.Exists(MyFile) = False Then
             If System.IO.Directory.Exists(MF.SFDPath) = False Then System.IO.Directory.CreateDirectory(MF.SFDPath)
