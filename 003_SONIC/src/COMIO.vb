@@ -316,7 +316,7 @@ Module COMIO
             WBUF(i) = i + 1 And &HFF
         Next
         WBUF(0) = MF.com_ADDR
-        WBUF(1) = &H1
+        WBUF(1) = com_COMTST
         Return sendreceive_FRAME(s + 4, 1, COMIO.com_REPLY, "Cancel")
     End Function
 End Module

@@ -19,7 +19,7 @@ Public Class Level
         ReDim WBUF(1)
 
         WBUF(0) = MF.com_ADDR
-        WBUF(1) = 25
+        WBUF(1) = com_LEVELADJ
 
         ' On a nonzero result the previous drawing and label are left as they were.
         If sendreceive_FRAME(8, 3, 300, "Cancel") = 0 Then

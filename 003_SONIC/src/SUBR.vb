@@ -430,7 +430,7 @@ Module SUBR
                 WBUF(i + 3) = wBuffer(i - 1 + 256 + adr)
             Next
             ' In server mode send_FIRM only updates the CRC.
-            send_FIRM(adr, NbRead + 4, True, 6)
+            send_FIRM(adr, NbRead + 4, True, com_LOADLG)
             adr += NbRead
             NbToRead -= NbRead
             MF.ProgressBar1.Value = CInt(adr / (wBuffer.Length - 256) * 100)
@@ -806,7 +806,7 @@ Module SUBR
     ''' blocks. multi = False closes the triple by appending a zeroed one. Returns -1 only when the
     ''' send fails; in server mode nothing is sent.
     ''' </summary>
-    Public Function send_FIRM(ByVal addr As Integer, ByVal size As Integer, Optional ByVal multi As Boolean = False, Optional ByVal func As Byte = 4) As Integer
+    Public Function send_FIRM(ByVal addr As Integer, ByVal size As Integer, Optional ByVal multi As Boolean = False, Optional ByVal func As Byte = com_LOADFM) As Integer
         WBUF(0) = MF.com_ADDR
         WBUF(1) = func
         U16tobyte(WBUF, 2, addr)     'Address of firmware parts

@@ -201,7 +201,7 @@ Public Class Settings
     Public Function get_CDT() As Boolean
         ReDim WBUF(1)
         WBUF(0) = MF.com_ADDR
-        WBUF(1) = &H10
+        WBUF(1) = com_RDCDT
         If (sendreceive_FRAME(516, 3, 300, "Cancel") <> 0) Then Return False
         ' The first two reply bytes are skipped.
         For n = 0 To 511
@@ -227,7 +227,7 @@ Public Class Settings
         Call U16tobyte(CDT, &H8C, calc_CRC(CDT, &HFFFF, INFO_D, byteto16(CDT, &H8A)))
 
         WBUF(0) = MF.com_ADDR
-        WBUF(1) = &H11
+        WBUF(1) = com_WRCDT
         For n = 0 To 511
             WBUF(n + 2) = CDT(n)
         Next
