@@ -7,7 +7,7 @@ Public Class Spectrum
     Dim yGain, yHold As Single
     Dim g As Graphics
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Spectrum_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         g = PB1.CreateGraphics
 
         Me.Location = New Point(MF.Location.X + 20, MF.Location.Y + 73)
@@ -65,7 +65,7 @@ Public Class Spectrum
         g.Dispose()
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpectrumTimer.Tick
+    Private Sub SpectrumTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpectrumTimer.Tick
         SpectrumTimer.Interval = 5000
         update_DISPLAY()
     End Sub
